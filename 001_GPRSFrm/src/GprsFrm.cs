@@ -128,8 +128,8 @@ namespace GPRSFrm {
         /// <returns></returns>
         public static string GetJZVal(string jzdata, string g, int jznum) {
             string val = string.Empty;
-            //jznum为校正次数 次数从1开始
-            for (int i = 1; i < jznum; i++) {
+            //jznum为校正次数 次数从1开始,J1..Jn都要查
+            for (int i = 1; i <= jznum; i++) {
                 //从配置文件中取出校正前的数据
                 string jz = OperateIniFile.ReadIniData(g, "J" + i, "", INIPath);
                 if (jz.Equals(jzdata)) {
