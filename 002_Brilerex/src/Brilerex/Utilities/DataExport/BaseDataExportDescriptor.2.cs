@@ -5,7 +5,7 @@ namespace Brilerex.Utilities.DataExport {
 	/// Common base for the export description types; it only carries an opaque UserData object that
 	/// is hidden from the property grid.
 	/// </summary>
-	public class BaseDataExportDescriptor {
+	public partial class BaseDataExportDescriptor {
 		private object userdata;
 		
 		public BaseDataExportDescriptor() {

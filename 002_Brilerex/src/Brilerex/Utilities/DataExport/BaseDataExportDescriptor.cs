@@ -7,7 +7,7 @@ namespace Brilerex.Utilities.DataExport
     /// <summary>
     /// Defines the base class of all data exporter property descriptors.
     /// </summary>
-    public abstract class BaseDataExportDescriptor : ICustomTypeDescriptor
+    public abstract partial class BaseDataExportDescriptor : ICustomTypeDescriptor
     {
         #region ICustomTypeDescriptor Members
 
