@@ -328,7 +328,7 @@ Namespace MelreRia
                             ' The cursor is released and the references cleared and collected
                             ' before the temporary shapefile is deleted, so no COM object still
                             ' holds its files open when they are removed.
-                            System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeaCursor)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(pFeaCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeaCursor)
                             pFeaCls = Nothing
                             pFeaCursor = Nothing
                             pFeature = Nothing
