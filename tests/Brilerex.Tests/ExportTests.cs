@@ -152,6 +152,26 @@ namespace Brilerex.Tests
         }
 
         [Fact]
+        public void SchemaAndExporterErrorPaths()
+        {
+            DataExportSchema schema = new DataExportSchema();
+            schema.FileEncoding = "no-such-encoding";
+            Assert.Equal("Windows-1252", schema.FileEncoding, ignoreCase: true);
+
+            string path = TempFile(".xml");
+            File.WriteAllText(path, "<Export Version=\"2\" Delimiter=\"|\"><DataSet Name=\"Other\" /></Export>");
+            Assert.True(schema.Load(path));
+            Assert.Equal(';', schema.Delimiter);
+            Assert.Equal("SchemaDataSet", schema.DataSetName);
+
+            IDataExporter exporter = DataExporterFactory.CreateExporter(ExportType.Delimited, null);
+            Assert.False(exporter.IsExportAllowed);
+            Assert.Throws<InvalidOperationException>(() => exporter.Export(TempFile(".txt")));
+            Assert.Throws<InvalidOperationException>(() => DataExporterFactory.CreateExporter(ExportType.Delimited, schema).Export(""));
+            Assert.Null(DataExporterFactory.CreateExporter((ExportType)7, schema));
+        }
+
+        [Fact]
         public void LocalizedDisplayNamesAndDescriptionsReachTheGridDescriptors()
         {
             DataExportSchema schema = new DataExportSchema();
