@@ -104,8 +104,8 @@ Public Class DataExportTests
     <Fact>
     Public Sub DxfExportWritesPolylinePolygonAndPointEntitiesAndRemovesTheTemporaryShapefile()
         Dim cases As New Dictionary(Of String, FeatureLayer) From {
-            {"line", Layer("line", esriGeometryType.esriGeometryPolyline, Shape(New Polyline, 0, 0, 10, 0, 10, 10))},
-            {"area", Layer("area", esriGeometryType.esriGeometryPolygon, Shape(New Polygon, 1, 1, 4, 1, 4, 4, 1, 4))},
+            {"line", Layer("line", esriGeometryType.esriGeometryPolyline, Shape(New Polyline, 0, 0, 10, 0, 10, 10), Shape(New Polyline, 0, 5, 8, 5))},
+            {"area", Layer("area", esriGeometryType.esriGeometryPolygon, Shape(New Polygon, 1, 1, 4, 1, 4, 4, 1, 4), Shape(New Polygon, 5, 5, 8, 5, 8, 8, 5, 8))},
             {"well", Layer("well", esriGeometryType.esriGeometryPoint, New ESRI.ArcGIS.Geometry.Point(2, 3), New ESRI.ArcGIS.Geometry.Point(7, 5))}}
         For Each item As KeyValuePair(Of String, FeatureLayer) In cases
             Dim baseName As String = Path.Combine(m_folder, item.Key)
@@ -114,23 +114,25 @@ Public Class DataExportTests
                 Assert.False(File.Exists(baseName & extension), baseName & extension)
             Next
             Dim dxf = Pairs(baseName & ".dxf")
-            Assert.Equal({"SECTION", "ENTITIES"}, {dxf(0).Value, dxf(1).Value})
-            Assert.Equal("EOF", dxf(dxf.Count - 1).Value)
+            Dim entity As String = If(item.Key = "well", "POINT", "LWPOLYLINE")
+            Assert.Equal({"SECTION", entity, entity, "ENDSEC", "EOF"}, Values(dxf, "0"))
+            Assert.Equal({"ENTITIES"}, Values(dxf, "2"))
             Assert.All(Values(dxf, "8"), Sub(layerName) Assert.Equal(baseName, layerName))
         Next
 
         Dim line = Pairs(Path.Combine(m_folder, "line.dxf"))
-        Assert.Equal({"3", "0"}, {Values(line, "90")(0), Values(line, "70")(0)})
-        Assert.Equal({"0", "10", "10"}, Values(line, "10"))
-        Assert.Equal({"0", "0", "10"}, Values(line, "20"))
+        Assert.Equal({"3", "2"}, Values(line, "90"))
+        Assert.Equal({"0", "0"}, Values(line, "70"))
+        Assert.Equal({"0", "10", "10", "0", "8"}, Values(line, "10"))
+        Assert.Equal({"0", "0", "10", "5", "5"}, Values(line, "20"))
 
         Dim area = Pairs(Path.Combine(m_folder, "area.dxf"))
-        Assert.Equal({"LWPOLYLINE", "5", "1"}, {Values(area, "0")(1), Values(area, "90")(0), Values(area, "70")(0)})
-        Assert.Equal({"1", "1", "4", "4", "1"}, Values(area, "10"))
-        Assert.Equal({"1", "4", "4", "1", "1"}, Values(area, "20"))
+        Assert.Equal({"5", "5"}, Values(area, "90"))
+        Assert.Equal({"1", "1"}, Values(area, "70"))
+        Assert.Equal({"1", "1", "4", "4", "1", "5", "5", "8", "8", "5"}, Values(area, "10"))
+        Assert.Equal({"1", "4", "4", "1", "1", "5", "8", "8", "5", "5"}, Values(area, "20"))
 
         Dim well = Pairs(Path.Combine(m_folder, "well.dxf"))
-        Assert.Equal(2, Values(well, "0").Count(Function(v) v = "POINT"))
         Assert.Equal({"2", "7"}, Values(well, "10"))
         Assert.Equal({"3", "5"}, Values(well, "20"))
     End Sub

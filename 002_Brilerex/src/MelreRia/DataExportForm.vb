@@ -245,6 +245,11 @@ Namespace MelreRia
                             pFeaCursor = pFeaCls.Search(Nothing, False)
                             pFeature = pFeaCursor.NextFeature
                             Try
+                                '开始输入标识符
+                                PrintLine(lngFreeFile, 0)
+                                PrintLine(lngFreeFile, "SECTION")
+                                PrintLine(lngFreeFile, 2)
+                                PrintLine(lngFreeFile, "ENTITIES")
                                 While Not pFeature Is Nothing
                                     '得到几何要素
                                     If pFeaCls.ShapeType = esriGeometryType.esriGeometryPolyline Then
@@ -282,10 +287,6 @@ Namespace MelreRia
                                         pPoint = pFeature.ShapeCopy
                                         If Not pPoint Is Nothing Then
                                             '输出点信息
-                                            PrintLine(lngFreeFile, 0)
-                                            PrintLine(lngFreeFile, "SECTION")
-                                            PrintLine(lngFreeFile, 2)
-                                            PrintLine(lngFreeFile, "ENTITIES")
                                             PrintLine(lngFreeFile, 0)
                                             PrintLine(lngFreeFile, "POINT")
                                             PrintLine(lngFreeFile, 5)
@@ -397,12 +398,6 @@ Namespace MelreRia
 
         '输出头文件
         Private Sub WriteHead(ByVal pFreeFile As Integer, ByVal pGeometry As ESRI.ArcGIS.Geometry.IPolyline, ByVal strShapeName As String, ByVal pPointColl As ESRI.ArcGIS.Geometry.IPointCollection)
-            '输出头数据
-            PrintLine(pFreeFile, 0)
-            PrintLine(pFreeFile, "SECTION")
-            PrintLine(pFreeFile, 2)
-            PrintLine(pFreeFile, "ENTITIES")
-
             '输入基本信息
             PrintLine(pFreeFile, 0)
             ' The entity is written with type LWPOLYLINE, handle 2B, owner 1F, and the layer set
