@@ -101,7 +101,7 @@ namespace GPRSFrm
                             Int64 value = 0;
                             Int64 dvalue = 0;
                             // Four bytes assembled big-endian.
-                            value = Bytes[SValue] << 24; dvalue |= value;
+                            value = (Int64)((UInt64)Bytes[SValue] << 24); dvalue |= value;
                             value = (Int64)((UInt64)Bytes[SValue + 1] << 16); dvalue |= value;
                             value = (Int64)((UInt64)Bytes[SValue + 2] << 8); dvalue |= value;
                             value = Bytes[SValue + 3]; dvalue |= value;
@@ -166,7 +166,7 @@ namespace GPRSFrm
             long value = 0;//0x 00 00 00 00
 
             long dvalue = 0;
-            value = Bytes[1] << 24; dvalue |= value;
+            value = (Int64)((UInt64)Bytes[1] << 24); dvalue |= value;
             value = (Int64)((UInt64)Bytes[2] << 16); dvalue |= value;
             value = (Int64)((UInt64)Bytes[3] << 8); dvalue |= value;
             value = Bytes[4]; dvalue |= value;
@@ -180,12 +180,13 @@ namespace GPRSFrm
             // example, a 10-byte packet gives 2 pairs formatted "a,b".
             int agcount = (Bytes.Length - StartIndx) / 2;
             string[] backValue = new string[agcount];
+            int indx = StartIndx;
             for (int i = 0; i < agcount; i++)
             {
-                int value1 = Bytes[StartIndx];
-                int value2 = Bytes[StartIndx + 1];
+                int value1 = Bytes[indx];
+                int value2 = Bytes[indx + 1];
                 backValue[i] = value1 + "," + value2;
-                StartIndx += 2;
+                indx += 2;
             }
 
             return backValue;

@@ -34,7 +34,7 @@ namespace GPRSFrm {
                         if (devType.dbch_devicetype == DBT_DEVTYP_PORT) {
                             // The port name, as UTF-16 text, starts right after the three fixed
                             // UInt32 header fields (12 bytes) of the port broadcast.
-                            string b = Marshal.PtrToStringUni((IntPtr)((int)m.LParam + (int)Marshal.SizeOf(typeof(DEV_BROADCAST_PORT_Fixed))));
+                            string b = Marshal.PtrToStringUni((IntPtr)((long)m.LParam + (int)Marshal.SizeOf(typeof(DEV_BROADCAST_PORT_Fixed))));
 
                             if (!String.IsNullOrEmpty(myCom.PortName)) {
                                 // Only removal of the port currently in use ends the read and
@@ -52,7 +52,7 @@ namespace GPRSFrm {
                         DEV_BROADCAST_HDR devType = (DEV_BROADCAST_HDR)Marshal.PtrToStructure(m.LParam, typeof(DEV_BROADCAST_HDR));
 
                         if (devType.dbch_devicetype == DBT_DEVTYP_PORT) {
-                            string b = Marshal.PtrToStringUni((IntPtr)((int)m.LParam + (int)Marshal.SizeOf(typeof(DEV_BROADCAST_PORT_Fixed))));
+                            string b = Marshal.PtrToStringUni((IntPtr)((long)m.LParam + (int)Marshal.SizeOf(typeof(DEV_BROADCAST_PORT_Fixed))));
                             // An inserted port is tried only while no port is open, so an existing
                             // connection is never replaced.
                             if (!myCom.IsOpen) {
@@ -778,6 +778,8 @@ namespace GPRSFrm {
 
         public void SetProgressBarValue(int value) {
             this.Invoke(new Action(() => {
+                // The bar's previous bitmap is disposed once it has been replaced.
+                Image old = progressBar1.BackgroundImage;
                 if (value > 0) {
                     // Bar width is proportional: value 60 of Maximum 130 on a 215-pixel bar gives
                     // 60 * 215 / 130 = 99 pixels. Any positive value draws at least 1 pixel.
@@ -797,6 +799,9 @@ namespace GPRSFrm {
                 else {
                     Bitmap bitmap = new Bitmap(1, 1);
                     progressBar1.BackgroundImage = bitmap;
+                }
+                if (old != null) {
+                    old.Dispose();
                 }
                 lbl_Process.Text = String.Format("{0}/{1}", value, Maximum);
             }));
@@ -861,7 +866,15 @@ namespace GPRSFrm {
         public void InitAd(SellerInfo Result) {
             if (Result != null) {
                 if (Result.FileStream != null && Result.FileStream.Length > 0) {
-                    pb_title.Image = System.Drawing.Image.FromStream(new MemoryStream(Result.FileStream));
+                    Image title = System.Drawing.Image.FromStream(new MemoryStream(Result.FileStream));
+                    if (this.InvokeRequired) {
+                        this.Invoke(new Action(() => {
+                            pb_title.Image = title;
+                        }));
+                    }
+                    else {
+                        pb_title.Image = title;
+                    }
                 }
 
                 if (Result.Products != null && Result.Products.Count > 0) {
@@ -903,13 +916,15 @@ namespace GPRSFrm {
             HttpWebRequest request = (HttpWebRequest)WebRequest.Create(Url);
             request.Method = "GET";
             request.ContentType = "text/html;charset=UTF-8";
-            HttpWebResponse response = (HttpWebResponse)request.GetResponse();
-            Stream responseStream = response.GetResponseStream();
-            StreamReader reader = new StreamReader(responseStream, Encoding.GetEncoding("utf-8"));
-            string result = reader.ReadToEnd();
-            reader.Close();
-            responseStream.Close();
-            return result;
+            using (HttpWebResponse response = (HttpWebResponse)request.GetResponse()) {
+                Stream responseStream = response.GetResponseStream();
+                using (StreamReader reader = new StreamReader(responseStream, Encoding.GetEncoding("utf-8"))) {
+                    string result = reader.ReadToEnd();
+                    reader.Close();
+                    responseStream.Close();
+                    return result;
+                }
+            }
         }
 
         private ipInfo GetIPInfo() {

@@ -14,6 +14,7 @@ namespace GPRS.Tests
             Assert.Equal(70000, item.GetRecords());
             Assert.Equal(2, item.SCount);
             Assert.Equal(new[] { "1,1", "0,3" }, item.GetAG());
+            Assert.Equal(new[] { "1,1", "0,3" }, item.GetAG());
         }
 
         [Fact]

@@ -3,6 +3,8 @@ using System.Data;
 using System.Diagnostics;
 using System.IO;
 using System.Reflection;
+using System.Runtime.InteropServices;
+using System.Text;
 using System.Threading;
 using System.Windows.Forms;
 using GPRSFrm;
@@ -16,6 +18,27 @@ namespace GPRS.Tests
     /// </summary>
     public class DeviceTests
     {
+        /// <summary>Hands the form a port's device-change message as Windows sends it: a DEV_BROADCAST_PORT whose
+        /// name follows its three UInt32 fields.</summary>
+        static void DeviceChange(GprsFrm form, int change, string portName)
+        {
+            byte[] name = Encoding.Unicode.GetBytes(portName + "\0");
+            IntPtr broadcast = Marshal.AllocHGlobal(12 + name.Length);
+            try
+            {
+                Marshal.WriteInt32(broadcast, 0, 12 + name.Length);
+                Marshal.WriteInt32(broadcast, 4, (int)GprsFrm.DBT_DEVTYP_PORT);
+                Marshal.WriteInt32(broadcast, 8, 0);
+                Marshal.Copy(name, 0, broadcast + 12, name.Length);
+                object[] message = { Message.Create(form.Handle, GprsFrm.WM_DEVICE_CHANGE, (IntPtr)change, broadcast) };
+                typeof(GprsFrm).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, message);
+            }
+            finally
+            {
+                Marshal.FreeHGlobal(broadcast);
+            }
+        }
+
         [Fact]
         public void HandshakeReadAndEraseAgainstTheDevice()
         {
@@ -50,6 +73,13 @@ namespace GPRS.Tests
                         Assert.True(form.HandShake(link));
                         Assert.Equal("0", count.Text);
                         port.Close();
+
+                        DeviceChange(form, GprsFrm.DBT_DEVICEARRIVAL, link);
+                        Assert.True(port.IsOpen);
+                        Assert.Equal(link, port.PortName);
+                        DeviceChange(form, GprsFrm.DBT_DEVICE_REMOVE_COMPLETE, link);
+                        Assert.False(port.IsOpen);
+                        Assert.Equal("0", count.Text);
                     }
                 }
                 finally

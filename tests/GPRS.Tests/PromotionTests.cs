@@ -5,6 +5,7 @@ using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Threading;
 using System.Windows.Forms;
 using GPRSFrm;
 using Newtonsoft.Json;
@@ -21,12 +22,11 @@ namespace GPRS.Tests
             return (Control)typeof(GprsFrm).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
         }
 
-        [Fact]
-        public void CachedSellerIsShownAtStart()
+        static SellerInfo Seller()
         {
             MemoryStream png = new MemoryStream();
             new Bitmap(4, 4).Save(png, ImageFormat.Png);
-            SellerInfo seller = new SellerInfo
+            return new SellerInfo
             {
                 SellerName = "经销商",
                 FileStream = png.ToArray(),
@@ -36,7 +36,12 @@ namespace GPRS.Tests
                     new ProductResult { ProductName = "水位计", Introduce = "三档", Linkage = "http://ads.example/2" }
                 }
             };
-            File.WriteAllText(cache, JsonConvert.SerializeObject(seller));
+        }
+
+        [Fact]
+        public void CachedSellerIsShownAtStart()
+        {
+            File.WriteAllText(cache, JsonConvert.SerializeObject(Seller()));
             try
             {
                 using (GprsFrm form = new GprsFrm())
@@ -50,6 +55,35 @@ namespace GPRS.Tests
             finally
             {
                 File.Delete(cache);
+            }
+        }
+
+        [Fact]
+        public void SellerFetchedOnAPoolThreadIsShownThroughTheFormThread()
+        {
+            Control.CheckForIllegalCrossThreadCalls = true;
+            try
+            {
+                using (GprsFrm form = new GprsFrm())
+                {
+                    form.Show();
+                    Exception error = null;
+                    Thread fetch = new Thread(() =>
+                    {
+                        try { form.InitAd(Seller()); }
+                        catch (Exception e) { error = e; }
+                    });
+                    fetch.Start();
+                    while (fetch.IsAlive)
+                        Application.DoEvents();
+                    Assert.Null(error);
+                    Assert.NotNull(((PictureBox)Field(form, "pb_title")).Image);
+                    Assert.Equal(2, Field(form, "pl_ad").Controls.OfType<uc_Productinfo>().Count());
+                }
+            }
+            finally
+            {
+                Control.CheckForIllegalCrossThreadCalls = false;
             }
         }
 
