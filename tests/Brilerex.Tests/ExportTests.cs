@@ -2,7 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
+using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Brilerex.Utilities.DataExport;
@@ -79,11 +81,38 @@ namespace Brilerex.Tests
             return new DataSetField("Temp", "Temp", TypeCode.Double, "Values");
         }
 
+        static T Member<T>(object owner, string name)
+        {
+            return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+        }
+
+        /// <summary>A property the grid reports as changed.</summary>
+        class ChangedItem : GridItem
+        {
+            readonly string label;
+            readonly object value;
+
+            public ChangedItem(string label, object value)
+            {
+                this.label = label;
+                this.value = value;
+            }
+
+            public override GridItemCollection GridItems { get { return null; } }
+            public override GridItemType GridItemType { get { return GridItemType.Property; } }
+            public override string Label { get { return label; } }
+            public override GridItem Parent { get { return null; } }
+            public override PropertyDescriptor PropertyDescriptor { get { return null; } }
+            public override object Value { get { return value; } }
+            public override bool Select() { return false; }
+        }
+
         [Fact]
         public void SaveThenLoadKeepsFieldsSectionsAndStyles()
         {
             ExportField temp = Field(Temp(), 9, TextAlign.Center, true);
             temp.Style.FormatString = "0.00";
+            temp.Style.ForeColor = Color.FromArgb(255, 18, 52, 86);
             temp.Grouping = true;
             DataExportSchema schema = Schema(ExportType.FixedWidth, Field(Station(), 12, TextAlign.Left, false), temp);
             schema.Delimiter = '|';
@@ -106,6 +135,23 @@ namespace Brilerex.Tests
             Assert.Equal("9 Center True 0.00", style.Width + " " + style.Alignment + " " + style.Quoted + " " + style.FormatString);
             Assert.True(section.Fields[1].Grouping);
             Assert.Equal(TextAlign.Left, section.Fields[0].Style.Alignment);
+            Assert.Equal(Color.FromArgb(255, 18, 52, 86).ToArgb(), style.ForeColor.ToArgb());
+            Assert.Equal(Color.White, style.BackColor);
+        }
+
+        [Fact]
+        public void SectionWithoutHeaderKeepsItsFields()
+        {
+            string path = TempFile(".xml");
+            File.WriteAllText(path, "<Export Version=\"1\"><DataSet Name=\"Readings\"><Fields>"
+                + "<Field Name=\"Station\"><DataField>Station</DataField><TypeName>String</TypeName></Field>"
+                + "</Fields></DataSet><Sections><Section Name=\"Plain\" Marker=\"P\"><SectionFields>"
+                + "<SectionField><Value>Station</Value></SectionField>"
+                + "</SectionFields></Section></Sections></Export>");
+            DataExportSchema schema = new DataExportSchema();
+            Assert.True(schema.Load(path));
+            ExportSection section = Assert.Single(schema.Sections);
+            Assert.Equal("Station", Assert.Single(section.Fields).ValueFieldId);
         }
 
         [Fact]
@@ -210,6 +256,48 @@ namespace Brilerex.Tests
             Assert.Equal("Readings", loaded.DataSetName);
             Assert.Equal(TypeCode.Double, loaded.DataSetFields["Temp"].FieldTypeCode);
             Assert.Equal("Section1 SEC1", loaded.Sections[0].Name + " " + loaded.Sections[0].Marker);
+        }
+
+        [Fact]
+        public void EditorTakesAWhitespaceDelimiterAndKeepsTheChosenSectionAfterAnEdit()
+        {
+            string path = TempFile(".xml");
+            List<string> messages = new List<string>();
+            using (ExportSchemaEditor editor = new ExportSchemaEditor(path, Table()))
+            using (Timer answer = new Timer { Interval = 100 })
+            {
+                answer.Tick += (sender, e) =>
+                {
+                    foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm").ToList())
+                    {
+                        messages.Add(box.Text);
+                        box.Close();
+                    }
+                };
+                answer.Start();
+                editor.Show();
+                Member<Button>(editor, "newSectionButton").PerformClick();
+                Member<ComboBox>(editor, "sectionComboBox").SelectedIndex = 0;
+                TreeView tree = Member<TreeView>(editor, "dataSetFieldsTreeView");
+                tree.SelectedNode = tree.Nodes.Find("Station", true)[0];
+                MethodInfo changed = typeof(ExportSchemaEditor).GetMethod("sectionPropertyGrid_PropertyValueChanged", BindingFlags.NonPublic | BindingFlags.Instance);
+
+                Member<DataExportSchema>(editor, "schema").Sections[0].Name = "Stations";
+                changed.Invoke(editor, new object[] { null, new PropertyValueChangedEventArgs(new ChangedItem("Name", "Stations"), "Section1") });
+                Member<DataExportSchema>(editor, "schema").Delimiter = '\t';
+                changed.Invoke(editor, new object[] { null, new PropertyValueChangedEventArgs(new ChangedItem("Delimiter", '\t'), ';') });
+                TabPage fieldsPage = Member<TabPage>(editor, "fieldsTabPage");
+                ((TabControl)fieldsPage.Parent).SelectedTab = fieldsPage;
+                Member<Button>(editor, "addFieldButton").PerformClick();
+                editor.AcceptButton.PerformClick();
+                editor.Close();
+            }
+            Assert.Empty(messages);
+            DataExportSchema loaded = new DataExportSchema();
+            Assert.True(loaded.Load(path));
+            Assert.Equal('\t', loaded.Delimiter);
+            Assert.Equal("Stations", loaded.Sections[0].Name);
+            Assert.Equal("Station", Assert.Single(loaded.Sections[0].Fields).ValueFieldId);
         }
     }
 }

@@ -152,19 +152,15 @@ namespace Brilerex.Utilities.DataExport
         /// </returns>
         public PropertyDescriptorCollection GetProperties(Attribute[] attributes)
         {
-            // This shares the cache with the unfiltered overload, so whichever call runs first
-            // decides the properties that both overloads return.
-            if (localizedProperties == null)
+            // The filtered set is built for each call from its own attributes; only the unfiltered
+            // set of the other overload is cached.
+            PropertyDescriptorCollection originalProps = TypeDescriptor.GetProperties(this, attributes, true);
+            PropertyDescriptorCollection filteredProperties = new PropertyDescriptorCollection(null);
+            foreach (PropertyDescriptor pd in originalProps)
             {
-                // The attribute filter is applied only when the cache is first built.
-                PropertyDescriptorCollection originalProps = TypeDescriptor.GetProperties(this, attributes, true);
-                localizedProperties = new PropertyDescriptorCollection(null);
-                foreach (PropertyDescriptor pd in originalProps)
-                {
-                    localizedProperties.Add(new LocalizedPropertyDescriptor(pd));
-                }
+                filteredProperties.Add(new LocalizedPropertyDescriptor(pd));
             }
-            return localizedProperties;
+            return filteredProperties;
         }
 
         /// <summary>

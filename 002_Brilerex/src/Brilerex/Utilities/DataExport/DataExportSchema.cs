@@ -159,11 +159,15 @@ namespace Brilerex.Utilities.DataExport {
 				try {
 					schema.Load(fullSchemaPath);
 					
-					// The Version attribute must match SCHEMAFILEVERSION; on a mismatch nothing is
-					// read, yet Load still returns true. A missing Version attribute makes this
-					// line throw a NullReferenceException, which the XmlException handler does not
-					// catch.
-					if (schema.DocumentElement.Attributes["Version"].InnerText == SCHEMAFILEVERSION) {
+					// The Version attribute must match SCHEMAFILEVERSION; on a mismatch, or when
+					// it is missing, nothing is read, yet Load still returns true.
+					XmlAttribute version = schema.DocumentElement.Attributes["Version"];
+					if (version != null && version.InnerText == SCHEMAFILEVERSION) {
+						// The file replaces the fields and sections of an earlier Load or
+						// assignment.
+						this.dataSetFields.Clear();
+						this.sections.Clear();
+						
 						XmlAttribute curAttr;
 						
 						curAttr = schema.DocumentElement.Attributes["Encoding"];
@@ -230,8 +234,7 @@ namespace Brilerex.Utilities.DataExport {
 											DataSetField dataField = DataSetField.Create(navigator);
 											if (dataField != null) {
 												// Dictionary.Add throws on a duplicate DataField
-												// key, and fields already present from an earlier
-												// Load or assignment also collide.
+												// key within the file.
 												this.dataSetFields.Add(dataField.DataField, dataField);
 											}
 										}
@@ -241,8 +244,7 @@ namespace Brilerex.Utilities.DataExport {
 						}
 						
 						navigator = schema.DocumentElement.CreateNavigator();
-						// Sections are appended to the existing list, so loading twice into the
-						// same instance duplicates them.
+						// Sections are appended to the list that was cleared above.
 						if (navigator.MoveToChild("Sections", string.Empty) && navigator.MoveToFirstChild()) {
 							do {
 								if (navigator.Name.Equals("Section")) {

@@ -32,9 +32,10 @@ namespace Brilerex.Utilities.DataExport {
 						switch (fieldNavigator.Name) {
 							case "Value":
 								string dataField = fieldNavigator.Value;
-								// The indexer throws KeyNotFoundException for a name missing from
-								// dataFields, so the null check only catches a key mapped to null.
-								DataSetField curDataField = dataFields[dataField];
+								// A name missing from dataFields leaves the field unset, so Create
+								// throws InvalidOperationException below.
+								DataSetField curDataField;
+								dataFields.TryGetValue(dataField, out curDataField);
 								if (curDataField == null) {
 									continue;
 								}

@@ -282,6 +282,10 @@ namespace Brilerex.Utilities.DataExport
             // This checks the schema field, but the items come from the exportSchema argument.
             if (schema != null)
             {
+                // The selected section stays selected when it is still in the schema, so the field
+                // buttons keep working on it.
+                object selectedSection = sectionComboBox.SelectedItem;
+
                 // Clear items in the combobox
                 sectionComboBox.Items.Clear();
 
@@ -290,6 +294,7 @@ namespace Brilerex.Utilities.DataExport
                     // Add sections to comboBox
                     sectionComboBox.Items.Add(section);
                 }
+                sectionComboBox.SelectedItem = selectedSection;
             }
         }
 
@@ -565,8 +570,9 @@ namespace Brilerex.Utilities.DataExport
             {
                 // NOTE! It's possible to add multiple characters into the texbox
                 // so only the first symbol is checked and it must not be
-                // the same as decimal symbol
-                string newValue = e.ChangedItem.Value.ToString().Trim();
+                // the same as decimal symbol. A space is a valid grouping symbol, so the value
+                // is not trimmed.
+                string newValue = e.ChangedItem.Value.ToString();
                 if (!string.IsNullOrEmpty(newValue) && !newValue.Equals("\0"))
                 {
                     char value = newValue[0];
@@ -587,8 +593,9 @@ namespace Brilerex.Utilities.DataExport
             }
             else if (e.ChangedItem.Label.Equals("Delimiter"))
             {
-                // Delimiter must not be empty
-                string newValue = e.ChangedItem.Value.ToString().Trim();
+                // Delimiter must not be empty; a tab or a space is a valid delimiter, so the value
+                // is not trimmed.
+                string newValue = e.ChangedItem.Value.ToString();
                 // Delimiter and quote character only need a value; they are not checked against
                 // each other or against the number symbols.
                 if (string.IsNullOrEmpty(newValue) || newValue.Equals("\0"))

@@ -36,12 +36,10 @@ namespace Brilerex.Utilities.DataExport {
 				
 				if (sectionNavigator.MoveToChild("Header", "")) {
 					retVal.header = ExportSectionHeader.Create(sectionNavigator);
+					// Returns to the Section element after reading Header so SectionFields can be
+					// found; when no Header exists the navigator is still there.
+					sectionNavigator.MoveToParent();
 				}
-				
-				// Returns to the Section element after reading Header so SectionFields can be
-				// found; when no Header exists the navigator was already there and moves to the
-				// Section's parent instead.
-				sectionNavigator.MoveToParent();
 				
 				if (sectionNavigator.MoveToChild("SectionFields", "")) {
 					if (sectionNavigator.MoveToFirstChild()) {

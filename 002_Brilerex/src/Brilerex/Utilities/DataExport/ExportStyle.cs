@@ -177,8 +177,9 @@ namespace Brilerex.Utilities.DataExport
                                 {
                                     // Color.FromName does not throw for an unknown name; it
                                     // returns a color with zero ARGB values, so the catch branches
-                                    // are reached only for exceptions it raises.
-                                    style.foreColor = Color.FromName(nav.Value);
+                                    // are reached only for exceptions it raises. A color without a
+                                    // known name is written as its hex ARGB value and read back as such.
+                                    style.foreColor = FromXmlName(nav.Value);
                                 }
                                 catch (ArgumentNullException)
                                 {
@@ -192,7 +193,7 @@ namespace Brilerex.Utilities.DataExport
                             case "BackColor":
                                 try
                                 {
-                                    style.backColor = Color.FromName(nav.Value);
+                                    style.backColor = FromXmlName(nav.Value);
                                 }
                                 catch (ArgumentNullException)
                                 {
@@ -228,10 +229,26 @@ namespace Brilerex.Utilities.DataExport
                     fs |= FontStyle.Strikeout;
                 }
                 // The font is built once, after all elements are read, so the font parts can
-                // appear in any order.
+                // appear in any order. The default font it replaces is released.
+                style.fieldFont.Dispose();
                 style.fieldFont = new Font(fontFamily, fontSize, fs, fontUnit, gdiCharSet, isVertical);
             }
             return style;
+        }
+
+        /// <summary>
+        /// The color of a name that AddToXml wrote: a known color name, or the hex ARGB value that
+        /// Color.Name gives for any other color.
+        /// </summary>
+        private static Color FromXmlName(string name)
+        {
+            Color color = Color.FromName(name);
+            int argb;
+            if (!color.IsKnownColor && int.TryParse(name, NumberStyles.HexNumber, CultureInfo.InvariantCulture, out argb))
+            {
+                color = Color.FromArgb(argb);
+            }
+            return color;
         }
 
         /// <summary>
@@ -423,7 +440,7 @@ namespace Brilerex.Utilities.DataExport
                 writer.WriteElementString("Strikeout", this.FieldFont.Strikeout.ToString());
                 writer.WriteElementString("Underline", this.FieldFont.Underline.ToString());
                 // Color names are written by Name; for a color that is not a known name this is a
-                // hex ARGB string, which FromName does not turn back into the same color.
+                // hex ARGB string, which FromXmlName turns back into the same color.
                 writer.WriteElementString("ForeColor", this.ForeColor.Name);
                 writer.WriteElementString("BackColor", this.BackColor.Name);
                 writer.WriteEndElement();
@@ -575,18 +592,15 @@ namespace Brilerex.Utilities.DataExport
         /// </returns>
         public PropertyDescriptorCollection GetProperties(Attribute[] attributes)
         {
-            // This shares the cache with GetProperties(), so the first call's attribute filter
-            // decides the set that every later call returns, whatever attributes those calls pass.
-            if (localizedProperties == null)
+            // The filtered set is built for each call from its own attributes; only the unfiltered
+            // set of GetProperties() is cached.
+            PropertyDescriptorCollection originalProps = TypeDescriptor.GetProperties(this, attributes, true);
+            PropertyDescriptorCollection filteredProperties = new PropertyDescriptorCollection(null);
+            foreach (PropertyDescriptor pd in originalProps)
             {
-                PropertyDescriptorCollection originalProps = TypeDescriptor.GetProperties(this, attributes, true);
-                localizedProperties = new PropertyDescriptorCollection(null);
-                foreach (PropertyDescriptor pd in originalProps)
-                {
-                    localizedProperties.Add(new LocalizedPropertyDescriptor(pd));
-                }
+                filteredProperties.Add(new LocalizedPropertyDescriptor(pd));
             }
-            return localizedProperties;
+            return filteredProperties;
         }
 
         /// <summary>

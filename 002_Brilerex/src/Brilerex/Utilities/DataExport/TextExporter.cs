@@ -58,21 +58,27 @@ namespace Brilerex.Utilities.DataExport
 
             // The writer is kept in a field so that the private Export overload can write to it.
             writer = new StreamWriter(fileStream, ExportSchema.Encoding);
-            foreach (ExportSection section in ExportSchema.Sections)
+            try
             {
-                if(IncludeSectionHeaders)
+                foreach (ExportSection section in ExportSchema.Sections)
                 {
-                    // The section header line is written before that section's column headers and
-                    // rows.
-                    writer.WriteLine(section.Header.Value);
+                    if(IncludeSectionHeaders)
+                    {
+                        // The section header line is written before that section's column headers and
+                        // rows.
+                        writer.WriteLine(section.Header.Value);
+                    }
+                    DataTable table = GetDataTableForSection(section);
+                    this.Export(table, section, IncludeColumnHeaders);
                 }
-                DataTable table = GetDataTableForSection(section);
-                this.Export(table, section, IncludeColumnHeaders);
             }
-            // Closing the writer flushes it and closes the underlying stream, so the second Close
-            // finds it already closed and has no effect.
-            writer.Close();
-            fileStream.Close();
+            finally
+            {
+                // Closing the writer flushes it and closes the underlying stream, so the second Close
+                // finds it already closed and has no effect. Both are closed on an error too.
+                writer.Close();
+                fileStream.Close();
+            }
             return true;
         }
 
