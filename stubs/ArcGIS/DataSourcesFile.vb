@@ -41,7 +41,7 @@ Namespace ESRI.ArcGIS.DataSourcesFile
         End Property
 
         Private Function ShpPath(ByVal name As String) As String
-            Dim file As String = Path.Combine(m_path, name)
+            Dim file As String = System.IO.Path.Combine(m_path, name)
             Return If(file.EndsWith(".shp", StringComparison.OrdinalIgnoreCase), file, file & ".shp")
         End Function
 
@@ -60,7 +60,7 @@ Namespace ESRI.ArcGIS.DataSourcesFile
                         shapeType = esriGeometryType.esriGeometryNull
                 End Select
             End Using
-            Dim featureClass As New FeatureClass(Path.GetFileNameWithoutExtension(file), shapeType, esriFeatureType.esriFTSimple) With {.Workspace = Me}
+            Dim featureClass As New FeatureClass(System.IO.Path.GetFileNameWithoutExtension(file), shapeType, esriFeatureType.esriFTSimple) With {.Workspace = Me}
             For Each source As NetTopologySuite.Features.Feature In Shapefile.ReadAllFeatures(file)
                 Dim target As New Geodatabase.Feature With {.Shape = ToShape(source.Geometry)}
                 For Each attribute As String In source.Attributes.GetNames()
@@ -73,10 +73,14 @@ Namespace ESRI.ArcGIS.DataSourcesFile
 
         ''' <summary>
         ''' Writes the feature class as the shapefile name (.shp, .shx, .dbf), with placeholder spatial-index files
-        ''' (.sbn, .sbx) that hold the shapefile header only; a feature without attributes gets an Id.
+        ''' (.sbn, .sbx) that hold the shapefile header only; a feature without attributes gets an Id. A shapefile
+        ''' of that name that exists already is not replaced: the write fails.
         ''' </summary>
         Friend Sub Write(ByVal name As String, ByVal source As IFeatureClass)
             Dim file As String = ShpPath(name)
+            If System.IO.File.Exists(file) Then
+                Throw New IOException("The shapefile " & file & " exists already.")
+            End If
             Dim features As New List(Of NetTopologySuite.Features.IFeature)
             Dim cursor As IFeatureCursor = source.Search(Nothing, False)
             Dim item As Geodatabase.IFeature = cursor.NextFeature()
@@ -94,15 +98,15 @@ Namespace ESRI.ArcGIS.DataSourcesFile
                 features.Add(New NetTopologySuite.Features.Feature(ToNts(item.ShapeCopy), attributes))
                 item = cursor.NextFeature()
             End While
-            Using shp As FileStream = System.IO.File.Create(file), shx As FileStream = System.IO.File.Create(Path.ChangeExtension(file, ".shx")), dbf As FileStream = System.IO.File.Create(Path.ChangeExtension(file, ".dbf"))
+            Using shp As FileStream = System.IO.File.Create(file), shx As FileStream = System.IO.File.Create(System.IO.Path.ChangeExtension(file, ".shx")), dbf As FileStream = System.IO.File.Create(System.IO.Path.ChangeExtension(file, ".dbf"))
                 Shapefile.WriteAllFeatures(features, shp, shx, dbf, Nothing, Nothing, Nothing)
             End Using
             Dim header(99) As Byte
-            Using shx As FileStream = System.IO.File.OpenRead(Path.ChangeExtension(file, ".shx"))
+            Using shx As FileStream = System.IO.File.OpenRead(System.IO.Path.ChangeExtension(file, ".shx"))
                 shx.Read(header, 0, 100)
             End Using
-            System.IO.File.WriteAllBytes(Path.ChangeExtension(file, ".sbn"), header)
-            System.IO.File.WriteAllBytes(Path.ChangeExtension(file, ".sbx"), header)
+            System.IO.File.WriteAllBytes(System.IO.Path.ChangeExtension(file, ".sbn"), header)
+            System.IO.File.WriteAllBytes(System.IO.Path.ChangeExtension(file, ".sbx"), header)
         End Sub
 
         Private Shared ReadOnly factory As New Nts.GeometryFactory
@@ -112,17 +116,26 @@ Namespace ESRI.ArcGIS.DataSourcesFile
                 Dim p As Nts.Point = CType(geometry, Nts.Point)
                 Return New Geometry.Point(p.X, p.Y) With {.Z = If(Double.IsNaN(p.Z), 0, p.Z)}
             End If
-            Dim shape As PointCollectionBase
-            If TypeOf geometry Is Nts.Polygon OrElse TypeOf geometry Is Nts.MultiPolygon Then
-                shape = New Geometry.Polygon
-                geometry = CType(geometry.GetGeometryN(0), Nts.Polygon).ExteriorRing
-            Else
-                shape = New Geometry.Polyline
-            End If
-            For Each c As Nts.Coordinate In geometry.Coordinates
-                shape.AddPoint(New Geometry.Point(c.X, c.Y))
+            ' Each line, and each polygon's exterior and interior rings, becomes a part of the shape.
+            Dim isPolygon As Boolean = TypeOf geometry Is Nts.Polygon OrElse TypeOf geometry Is Nts.MultiPolygon
+            Dim parts As New List(Of Nts.Geometry)
+            For i As Integer = 0 To geometry.NumGeometries - 1
+                If isPolygon Then
+                    parts.Add(CType(geometry.GetGeometryN(i), Nts.Polygon).ExteriorRing)
+                    parts.AddRange(CType(geometry.GetGeometryN(i), Nts.Polygon).InteriorRings)
+                Else
+                    parts.Add(geometry.GetGeometryN(i))
+                End If
             Next
-            Return shape
+            Dim shape As IGeometryCollection = If(isPolygon, CType(New Geometry.Polygon, IGeometryCollection), New Geometry.Polyline)
+            For Each part As Nts.Geometry In parts
+                Dim points As PointCollectionBase = If(isPolygon, New Ring, New Geometry.Path)
+                For Each c As Nts.Coordinate In part.Coordinates
+                    points.AddPoint(New Geometry.Point(c.X, c.Y))
+                Next
+                shape.AddGeometry(points)
+            Next
+            Return CType(shape, IGeometry)
         End Function
 
         Private Shared Function ToNts(ByVal shape As IGeometry) As Nts.Geometry
@@ -130,18 +143,37 @@ Namespace ESRI.ArcGIS.DataSourcesFile
                 Dim p As IPoint = CType(shape, IPoint)
                 Return factory.CreatePoint(New Nts.Coordinate(p.X, p.Y))
             End If
-            Dim points As IPointCollection = CType(shape, IPointCollection)
-            Dim coordinates As New List(Of Nts.Coordinate)
-            For i As Integer = 0 To points.PointCount - 1
-                coordinates.Add(New Nts.Coordinate(points.Point(i).X, points.Point(i).Y))
+            ' A polygon's ring inside the shell before it is a hole of that shell; any other ring starts a polygon.
+            Dim parts As IGeometryCollection = CType(shape, IGeometryCollection)
+            Dim lines As New List(Of Nts.LineString)
+            Dim shells As New List(Of Nts.LinearRing)
+            Dim holes As New List(Of List(Of Nts.LinearRing))
+            For part As Integer = 0 To parts.GeometryCount - 1
+                Dim points As IPointCollection = CType(parts.Geometry(part), IPointCollection)
+                Dim coordinates As New List(Of Nts.Coordinate)
+                For i As Integer = 0 To points.PointCount - 1
+                    coordinates.Add(New Nts.Coordinate(points.Point(i).X, points.Point(i).Y))
+                Next
+                If TypeOf shape Is IPolygon Then
+                    If Not coordinates(0).Equals2D(coordinates(coordinates.Count - 1)) Then
+                        coordinates.Add(coordinates(0).Copy())
+                    End If
+                    Dim ring As Nts.LinearRing = factory.CreateLinearRing(coordinates.ToArray())
+                    If shells.Count > 0 AndAlso factory.CreatePolygon(shells.Last()).Contains(factory.CreatePolygon(ring)) Then
+                        holes.Last().Add(ring)
+                    Else
+                        shells.Add(ring)
+                        holes.Add(New List(Of Nts.LinearRing))
+                    End If
+                Else
+                    lines.Add(factory.CreateLineString(coordinates.ToArray()))
+                End If
             Next
             If TypeOf shape Is IPolygon Then
-                If Not coordinates(0).Equals2D(coordinates(coordinates.Count - 1)) Then
-                    coordinates.Add(coordinates(0).Copy())
-                End If
-                Return factory.CreatePolygon(coordinates.ToArray())
+                Dim polygons As Nts.Polygon() = shells.Select(Function(s, k) factory.CreatePolygon(s, holes(k).ToArray())).ToArray()
+                Return If(polygons.Length = 1, CType(polygons(0), Nts.Geometry), factory.CreateMultiPolygon(polygons))
             End If
-            Return factory.CreateLineString(coordinates.ToArray())
+            Return If(lines.Count = 1, CType(lines(0), Nts.Geometry), factory.CreateMultiLineString(lines.ToArray()))
         End Function
     End Class
 

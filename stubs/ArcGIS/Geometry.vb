@@ -1,11 +1,13 @@
-' Stand-in for ArcGIS (ESRI.ArcGIS.Geometry): points, polylines and polygons held in memory, with the queries the
-' MelreRia command makes of them.
+' Stand-in for ArcGIS (ESRI.ArcGIS.Geometry): points, polylines and polygons held in memory, with their parts (the
+' paths of a polyline, the rings of a polygon) and the queries the MelreRia command makes of them.
 Namespace ESRI.ArcGIS.Geometry
     Public Enum esriGeometryType
         esriGeometryNull
         esriGeometryPoint
         esriGeometryPolyline
         esriGeometryPolygon
+        esriGeometryPath
+        esriGeometryRing
     End Enum
 
     Public Enum esriSegmentExtension
@@ -29,9 +31,20 @@ Namespace ESRI.ArcGIS.Geometry
         Sub AddPoint(ByVal inPoint As IPoint)
     End Interface
 
-    Public Interface IPolyline
+    Public Interface ICurve
         Inherits IGeometry
         ReadOnly Property IsClosed() As Boolean
+    End Interface
+
+    ''' <summary>The parts of a polyline (paths) or of a polygon (rings).</summary>
+    Public Interface IGeometryCollection
+        ReadOnly Property GeometryCount() As Integer
+        ReadOnly Property Geometry(ByVal index As Integer) As IGeometry
+        Sub AddGeometry(ByVal inGeometry As IGeometry)
+    End Interface
+
+    Public Interface IPolyline
+        Inherits ICurve
         Sub QueryPoint(ByVal extension As esriSegmentExtension, ByVal distanceAlongCurve As Double, ByVal asRatio As Boolean, ByVal outPoint As IPoint)
     End Interface
 
@@ -84,12 +97,16 @@ Namespace ESRI.ArcGIS.Geometry
         End Function
     End Class
 
-    ''' <summary>The vertices of a polyline or of a polygon's ring, in order.</summary>
+    ''' <summary>
+    ''' The vertices of a geometry, in order: all its parts one after the other, each part starting at its index in
+    ''' starts (points added one by one go to the last part).
+    ''' </summary>
     Public MustInherit Class PointCollectionBase
         Inherits GeometryBase
         Implements IPointCollection
 
         Protected ReadOnly points As New List(Of IPoint)
+        Private ReadOnly starts As New List(Of Integer)
 
         Public ReadOnly Property PointCount() As Integer Implements IPointCollection.PointCount
             Get
@@ -104,6 +121,9 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
 
         Public Sub AddPoint(ByVal inPoint As IPoint) Implements IPointCollection.AddPoint
+            If starts.Count = 0 Then
+                starts.Add(0)
+            End If
             points.Add(New Point(inPoint.X, inPoint.Y) With {.Z = inPoint.Z})
         End Sub
 
@@ -115,12 +135,97 @@ Namespace ESRI.ArcGIS.Geometry
             For Each p As IPoint In points
                 target.AddPoint(p)
             Next
+            target.starts.Clear()
+            target.starts.AddRange(starts)
+            Return target
+        End Function
+
+        Protected ReadOnly Property PartCount() As Integer
+            Get
+                Return starts.Count
+            End Get
+        End Property
+
+        ''' <summary>Adds the points of a part (a path or a ring) as a part of their own.</summary>
+        Protected Sub AddPart(ByVal inGeometry As IGeometry)
+            Dim part As IPointCollection = CType(inGeometry, IPointCollection)
+            starts.Add(points.Count)
+            For i As Integer = 0 To part.PointCount - 1
+                AddPoint(part.Point(i))
+            Next
+        End Sub
+
+        ''' <summary>The points of part index copied into target.</summary>
+        Protected Function PartInto(Of T As PointCollectionBase)(ByVal index As Integer, ByVal target As T) As T
+            Dim last As Integer = If(index + 1 < starts.Count, starts(index + 1), points.Count)
+            For i As Integer = starts(index) To last - 1
+                target.AddPoint(points(i))
+            Next
             Return target
         End Function
     End Class
 
-    Public Class Polyline
+    ''' <summary>A part of a polyline.</summary>
+    Public Class Path
         Inherits PointCollectionBase
+        Implements ICurve
+
+        Public Overrides ReadOnly Property GeometryType() As esriGeometryType
+            Get
+                Return esriGeometryType.esriGeometryPath
+            End Get
+        End Property
+
+        Public ReadOnly Property IsClosed() As Boolean Implements ICurve.IsClosed
+            Get
+                Return IsRingClosed()
+            End Get
+        End Property
+
+        Friend Overrides Function Copy() As GeometryBase
+            Return CopyInto(New Path)
+        End Function
+    End Class
+
+    ''' <summary>A part of a polygon.</summary>
+    Public Class Ring
+        Inherits Path
+
+        Public Overrides ReadOnly Property GeometryType() As esriGeometryType
+            Get
+                Return esriGeometryType.esriGeometryRing
+            End Get
+        End Property
+
+        Friend Overrides Function Copy() As GeometryBase
+            Return CopyInto(New Ring)
+        End Function
+    End Class
+
+    ''' <summary>A geometry of parts of type TPart.</summary>
+    Public MustInherit Class PartCollectionBase(Of TPart As {PointCollectionBase, New})
+        Inherits PointCollectionBase
+        Implements IGeometryCollection
+
+        Public ReadOnly Property GeometryCount() As Integer Implements IGeometryCollection.GeometryCount
+            Get
+                Return PartCount
+            End Get
+        End Property
+
+        Public ReadOnly Property Geometry(ByVal index As Integer) As IGeometry Implements IGeometryCollection.Geometry
+            Get
+                Return PartInto(index, New TPart)
+            End Get
+        End Property
+
+        Public Sub AddGeometry(ByVal inGeometry As IGeometry) Implements IGeometryCollection.AddGeometry
+            AddPart(inGeometry)
+        End Sub
+    End Class
+
+    Public Class Polyline
+        Inherits PartCollectionBase(Of Path)
         Implements IPolyline
 
         Public Overrides ReadOnly Property GeometryType() As esriGeometryType
@@ -129,7 +234,7 @@ Namespace ESRI.ArcGIS.Geometry
             End Get
         End Property
 
-        Public ReadOnly Property IsClosed() As Boolean Implements IPolyline.IsClosed
+        Public ReadOnly Property IsClosed() As Boolean Implements ICurve.IsClosed
             Get
                 Return IsRingClosed()
             End Get
@@ -167,9 +272,9 @@ Namespace ESRI.ArcGIS.Geometry
         End Function
     End Class
 
-    ''' <summary>A polygon of one ring.</summary>
+    ''' <summary>A polygon of one ring or more.</summary>
     Public Class Polygon
-        Inherits PointCollectionBase
+        Inherits PartCollectionBase(Of Ring)
         Implements IPolygon, ITopologicalOperator, IArea
 
         Public Overrides ReadOnly Property GeometryType() As esriGeometryType
@@ -178,14 +283,24 @@ Namespace ESRI.ArcGIS.Geometry
             End Get
         End Property
 
-        ''' <summary>Closes the ring when its last vertex is not its first.</summary>
+        ''' <summary>Closes each ring whose last vertex is not its first.</summary>
         Public Sub Simplify() Implements ITopologicalOperator.Simplify
-            If points.Count > 0 AndAlso Not IsRingClosed() Then
-                AddPoint(points(0))
-            End If
+            Dim rings As New List(Of Ring)
+            For i As Integer = 0 To GeometryCount - 1
+                rings.Add(PartInto(i, New Ring))
+            Next
+            Dim closed As New Polygon
+            For Each part As Ring In rings
+                If Not part.IsClosed AndAlso part.PointCount > 0 Then
+                    part.AddPoint(part.Point(0))
+                End If
+                closed.AddGeometry(part)
+            Next
+            points.Clear()
+            closed.CopyInto(Me)
         End Sub
 
-        ''' <summary>The ring as a polyline.</summary>
+        ''' <summary>The rings as the paths of a polyline.</summary>
         Public ReadOnly Property Boundary() As IGeometry Implements ITopologicalOperator.Boundary
             Get
                 Return CopyInto(New Polyline)

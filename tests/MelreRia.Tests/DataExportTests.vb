@@ -7,7 +7,7 @@ Imports MelreRia
 Imports Xunit
 
 Public Class DataExportTests
-    Private ReadOnly m_folder As String = Path.Combine(Path.GetTempPath(), "melreria-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "melreria-" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
         Directory.CreateDirectory(m_folder)
@@ -18,6 +18,13 @@ Public Class DataExportTests
         Implements ILayer
 
         Public Property Name() As String Implements ILayer.Name
+    End Class
+
+    ''' <summary>An element that is not text.</summary>
+    Private Class MarkerElement
+        Implements IElement
+
+        Public Property Geometry() As IGeometry Implements IElement.Geometry
     End Class
 
     Private Shared Function Shape(Of T As PointCollectionBase)(ByVal shapeOf As T, ByVal ParamArray xy As Double()) As T
@@ -91,7 +98,7 @@ Public Class DataExportTests
     <Fact>
     Public Sub ShpExportWritesAShapefileOfTheLayerFeatures()
         Dim map As MapControl = MapWith(Layer("roads", esriGeometryType.esriGeometryPolyline, Shape(New Polyline, 0, 0, 10, 0, 10, 10), Shape(New Polyline, 0, 5, 8, 5)))
-        Dim target As String = Path.Combine(m_folder, "roads_out.shp")
+        Dim target As String = IO.Path.Combine(m_folder, "roads_out.shp")
 
         Assert.Equal({"信息提示"}, Export(map, False, target))
 
@@ -108,7 +115,7 @@ Public Class DataExportTests
             {"area", Layer("area", esriGeometryType.esriGeometryPolygon, Shape(New Polygon, 1, 1, 4, 1, 4, 4, 1, 4), Shape(New Polygon, 5, 5, 8, 5, 8, 8, 5, 8))},
             {"well", Layer("well", esriGeometryType.esriGeometryPoint, New ESRI.ArcGIS.Geometry.Point(2, 3), New ESRI.ArcGIS.Geometry.Point(7, 5))}}
         For Each item As KeyValuePair(Of String, FeatureLayer) In cases
-            Dim baseName As String = Path.Combine(m_folder, item.Key)
+            Dim baseName As String = IO.Path.Combine(m_folder, item.Key)
             Assert.Equal({"信息提示"}, Export(MapWith(item.Value), True, baseName & ".dxf"))
             For Each extension As String In {".shp", ".shx", ".dbf", ".sbn", ".sbx"}
                 Assert.False(File.Exists(baseName & extension), baseName & extension)
@@ -120,21 +127,61 @@ Public Class DataExportTests
             Assert.All(Values(dxf, "8"), Sub(layerName) Assert.Equal(baseName, layerName))
         Next
 
-        Dim line = Pairs(Path.Combine(m_folder, "line.dxf"))
+        Dim line = Pairs(IO.Path.Combine(m_folder, "line.dxf"))
         Assert.Equal({"3", "2"}, Values(line, "90"))
         Assert.Equal({"0", "0"}, Values(line, "70"))
         Assert.Equal({"0", "10", "10", "0", "8"}, Values(line, "10"))
         Assert.Equal({"0", "0", "10", "5", "5"}, Values(line, "20"))
 
-        Dim area = Pairs(Path.Combine(m_folder, "area.dxf"))
+        Dim area = Pairs(IO.Path.Combine(m_folder, "area.dxf"))
         Assert.Equal({"5", "5"}, Values(area, "90"))
         Assert.Equal({"1", "1"}, Values(area, "70"))
         Assert.Equal({"1", "1", "4", "4", "1", "5", "5", "8", "8", "5"}, Values(area, "10"))
         Assert.Equal({"1", "4", "4", "1", "1", "5", "8", "8", "5", "5"}, Values(area, "20"))
 
-        Dim well = Pairs(Path.Combine(m_folder, "well.dxf"))
+        Dim well = Pairs(IO.Path.Combine(m_folder, "well.dxf"))
         Assert.Equal({"2", "7"}, Values(well, "10"))
         Assert.Equal({"3", "5"}, Values(well, "20"))
+    End Sub
+
+    <Fact>
+    Public Sub DxfExportWritesEachPartOfALineOrPolygonAsAnEntityOfItsOwn()
+        Dim lines As New Polyline
+        lines.AddGeometry(Shape(New ESRI.ArcGIS.Geometry.Path, 0, 0, 5, 0))
+        lines.AddGeometry(Shape(New ESRI.ArcGIS.Geometry.Path, 0, 5, 5, 5, 5, 9))
+        Dim withHole As New Polygon
+        withHole.AddGeometry(Shape(New Ring, 0, 0, 0, 10, 10, 10, 10, 0, 0, 0))
+        withHole.AddGeometry(Shape(New Ring, 2, 2, 4, 2, 4, 4, 2, 4, 2, 2))
+
+        Export(MapWith(Layer("paths", esriGeometryType.esriGeometryPolyline, lines)), True, IO.Path.Combine(m_folder, "paths.dxf"))
+        Dim line = Pairs(IO.Path.Combine(m_folder, "paths.dxf"))
+        Assert.Equal({"SECTION", "LWPOLYLINE", "LWPOLYLINE", "ENDSEC", "EOF"}, Values(line, "0"))
+        Assert.Equal({"2", "3"}, Values(line, "90"))
+        Assert.Equal({"0", "5", "0", "5", "5"}, Values(line, "10"))
+        Assert.Equal({"0", "0", "5", "5", "9"}, Values(line, "20"))
+
+        Export(MapWith(Layer("rings", esriGeometryType.esriGeometryPolygon, withHole)), True, IO.Path.Combine(m_folder, "rings.dxf"))
+        Dim area = Pairs(IO.Path.Combine(m_folder, "rings.dxf"))
+        Assert.Equal({"SECTION", "LWPOLYLINE", "LWPOLYLINE", "ENDSEC", "EOF"}, Values(area, "0"))
+        Assert.Equal({"5", "5"}, Values(area, "90"))
+        Assert.Equal({"1", "1"}, Values(area, "70"))
+        Assert.Equal({"0", "0", "10", "10", "0", "2", "4", "4", "2", "2"}, Values(area, "10"))
+        Assert.Equal({"0", "10", "10", "0", "0", "2", "2", "4", "4", "2"}, Values(area, "20"))
+    End Sub
+
+    <Fact>
+    Public Sub NoFeatureLayerExportsNothingAndAFailedConversionLeavesTheDrawingClosed()
+        Assert.Empty(Export(MapWith(New ImageLayer With {.Name = "image"}), True, IO.Path.Combine(m_folder, "none.dxf")))
+        Assert.Empty(Directory.GetFiles(m_folder))
+
+        Dim baseName As String = IO.Path.Combine(m_folder, "roads")
+        Dim map As MapControl = MapWith(Layer("roads", esriGeometryType.esriGeometryPolyline, Shape(New Polyline, 0, 0, 10, 0)))
+        File.WriteAllText(baseName & ".shp", "")
+        Assert.ThrowsAny(Of IOException)(Function() Export(map, True, baseName & ".dxf"))
+        File.Delete(baseName & ".shp")
+        File.Delete(baseName & ".dxf")
+        Assert.Equal({"信息提示"}, Export(map, True, baseName & ".dxf"))
+        Assert.Equal({"SECTION", "LWPOLYLINE", "ENDSEC", "EOF"}, Values(Pairs(baseName & ".dxf"), "0"))
     End Sub
 
     <Fact>
@@ -142,10 +189,10 @@ Public Class DataExportTests
         Dim labels As New FeatureClass("labels", esriGeometryType.esriGeometryPolygon, esriFeatureType.esriFTAnnotation)
         Dim anchors As IGeometry() = {New ESRI.ArcGIS.Geometry.Point(3, 4), Shape(New Polygon, 0, 0, 4, 0, 4, 2, 0, 2), Shape(New Polyline, 0, 0, 6, 0)}
         For i As Integer = 0 To anchors.Length - 1
-            Dim symbol As New TextSymbol With {.Size = 12, .Angle = 30 * i, .Color = New RgbColor With {.RGB = 255}}
+            Dim symbol As New TextSymbol With {.Size = 12, .Angle = 30 * i, .Color = New RgbColor With {.RGB = 255 + 128 * 256 + 64 * 65536}}
             labels.Features.Add(New AnnotationFeature With {.Annotation = New TextElement With {.Geometry = anchors(i), .Text = "Label " & i, .Symbol = symbol}})
         Next
-        Dim baseName As String = Path.Combine(m_folder, "labels")
+        Dim baseName As String = IO.Path.Combine(m_folder, "labels")
 
         Export(MapWith(New FeatureLayer With {.Name = "labels", .FeatureClass = labels}), True, baseName & ".dxf")
 
@@ -156,6 +203,10 @@ Public Class DataExportTests
         Assert.Equal({"4", "1", "0"}, Values(dxf, "20"))
         Assert.Equal({"1.2", "1.2", "1.2"}, Values(dxf, "40"))
         Assert.Equal({"0", "30", "60"}, Values(dxf, "50"))
-        Assert.Equal({"255", "255", "255"}, Values(dxf, "62"))
+        Assert.Equal({"16744512", "16744512", "16744512"}, Values(dxf, "420"))
+        Assert.Empty(Values(dxf, "62"))
+
+        labels.Features.Add(New AnnotationFeature With {.Annotation = New MarkerElement With {.Geometry = New ESRI.ArcGIS.Geometry.Point(1, 1)}})
+        Assert.Equal({"错误提示"}, Export(MapWith(New FeatureLayer With {.Name = "labels", .FeatureClass = labels}), True, baseName & "2.dxf"))
     End Sub
 End Class

@@ -90,6 +90,8 @@ Namespace MelreRia
             '函数初始化
 
             '获取当前feature dataset
+            ' With no feature layer in the map nothing is selected and there is nothing to export.
+            If Me.cmbLayer.SelectedIndex < 0 Then Exit Sub
             pCurentFeatClass = CType(m_pColl.Item(Me.cmbLayer.SelectedIndex + 1), ESRI.ArcGIS.Carto.IFeatureLayer).FeatureClass
             pDataSet = CType(pCurentFeatClass, ESRI.ArcGIS.Geodatabase.IDataset)
             ' The source is passed to the converter as its full name object, not as the open
@@ -163,6 +165,9 @@ Namespace MelreRia
                             Dim lngIndex As Long
                             Dim pPoint As ESRI.ArcGIS.Geometry.IPoint
                             Dim pPointColl As ESRI.ArcGIS.Geometry.IPointCollection
+                            Dim pParts As ESRI.ArcGIS.Geometry.IGeometryCollection
+                            Dim lngPart As Integer
+                            Dim pCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor
 
                             ReDim pFreeFileArray(0)
                             ' FreeFile returns the next unused file number. It is kept in an array
@@ -183,7 +188,6 @@ Namespace MelreRia
                                     PrintLine(lngFreeFile, 2)
                                     PrintLine(lngFreeFile, "ENTITIES")
 
-                                    Dim pCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor
                                     Dim pAnnoFeature As ESRI.ArcGIS.Carto.IAnnotationFeature
                                     Dim pTextElement As ESRI.ArcGIS.Carto.ITextElement
 
@@ -208,15 +212,18 @@ Namespace MelreRia
                                     FileClose(pFreeFileArray)
 
                                     Me.Cursor = Cursors.Default
-                                    System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
+                                    If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
                                     Exit Sub
                                 End If
                             Catch pEx As Exception
-                                ' On an error while writing annotation, the file is closed and the
-                                ' method returns with whatever was already written.
+                                ' On an error while writing annotation, the file is closed, the
+                                ' search cursor released and the error shown; the method returns
+                                ' with whatever was already written.
                                 FileClose(pFreeFileArray)
+                                If Not pCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
 
                                 Me.Cursor = Cursors.Default
+                                MsgBox(pEx.Message, MsgBoxStyle.OkOnly, "错误提示")
                                 Exit Sub
                             End Try
 
@@ -231,7 +238,14 @@ Namespace MelreRia
                             pDatasetName.WorkspaceName = pWSNM
 
                             Dim pFeatureCon As New FeatureDataConverter
-                            pFeatureCon.ConvertFeatureClass(CType(pFeatureClassName, ESRI.ArcGIS.Geodatabase.IFeatureClassName), Nothing, Nothing, pTmpFeatureClassName, Nothing, Nothing, "", 100, 0)
+                            Try
+                                pFeatureCon.ConvertFeatureClass(CType(pFeatureClassName, ESRI.ArcGIS.Geodatabase.IFeatureClassName), Nothing, Nothing, pTmpFeatureClassName, Nothing, Nothing, "", 100, 0)
+                            Catch
+                                ' The drawing file is closed before the error goes on to the caller.
+                                FileClose(pFreeFileArray)
+                                Me.Cursor = Cursors.Default
+                                Throw
+                            End Try
 
                             Dim pWsf As ESRI.ArcGIS.Geodatabase.IFeatureWorkspace
                             Dim pFeaCls As ESRI.ArcGIS.Geodatabase.IFeatureClass
@@ -271,14 +285,21 @@ Namespace MelreRia
 
                                     '输出头数据
                                     If Not pPointColl Is Nothing Then
-                                        Call WriteHead(lngFreeFile, pPolyline, strFilePath, pPointColl)
-                                        '输出线信息
-                                        For lngIndex = 0 To pPointColl.PointCount - 1
-                                            pPoint = pPointColl.Point(lngIndex)
-                                            PrintLine(lngFreeFile, 10)
-                                            PrintLine(lngFreeFile, pPoint.X)
-                                            PrintLine(lngFreeFile, 20)
-                                            PrintLine(lngFreeFile, pPoint.Y)
+                                        ' Each part (a path of the line, a ring of the polygon
+                                        ' boundary) is an entity of its own, so separate parts are
+                                        ' not joined.
+                                        pParts = CType(pPolyline, ESRI.ArcGIS.Geometry.IGeometryCollection)
+                                        For lngPart = 0 To pParts.GeometryCount - 1
+                                            pPointColl = CType(pParts.Geometry(lngPart), ESRI.ArcGIS.Geometry.IPointCollection)
+                                            Call WriteHead(lngFreeFile, CType(pPointColl, ESRI.ArcGIS.Geometry.ICurve), strFilePath, pPointColl)
+                                            '输出线信息
+                                            For lngIndex = 0 To pPointColl.PointCount - 1
+                                                pPoint = pPointColl.Point(lngIndex)
+                                                PrintLine(lngFreeFile, 10)
+                                                PrintLine(lngFreeFile, pPoint.X)
+                                                PrintLine(lngFreeFile, 20)
+                                                PrintLine(lngFreeFile, pPoint.Y)
+                                            Next
                                         Next
                                     End If
                                     ' The point block runs for each feature whose geometry is a
@@ -311,12 +332,20 @@ Namespace MelreRia
                                     pFeature = pFeaCursor.NextFeature
                                 End While
                             Catch ex As Exception
+                                ' The file is closed, the temporary shapefile removed and the error
+                                ' shown; the drawing is not finished.
                                 FileClose(pFreeFileArray)
+                                If System.Runtime.InteropServices.Marshal.IsComObject(pFeaCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeaCursor)
                                 pFeaCls = Nothing
                                 pFeaCursor = Nothing
                                 pFeature = Nothing
                                 pTmpFeatureClassName = Nothing
                                 pDatasetName = Nothing
+                                GC.Collect()
+                                DeleteTemFile(strTempFile, strFilePath)
+                                Me.Cursor = Cursors.Default
+                                MsgBox(ex.Message, MsgBoxStyle.OkOnly, "错误提示")
+                                Exit Sub
                             End Try
 
                             '结束标识符
@@ -397,7 +426,7 @@ Namespace MelreRia
         End Function
 
         '输出头文件
-        Private Sub WriteHead(ByVal pFreeFile As Integer, ByVal pGeometry As ESRI.ArcGIS.Geometry.IPolyline, ByVal strShapeName As String, ByVal pPointColl As ESRI.ArcGIS.Geometry.IPointCollection)
+        Private Sub WriteHead(ByVal pFreeFile As Integer, ByVal pGeometry As ESRI.ArcGIS.Geometry.ICurve, ByVal strShapeName As String, ByVal pPointColl As ESRI.ArcGIS.Geometry.IPointCollection)
             '输入基本信息
             PrintLine(pFreeFile, 0)
             ' The entity is written with type LWPOLYLINE, handle 2B, owner 1F, and the layer set
@@ -474,8 +503,10 @@ Namespace MelreRia
             PrintLine(pFreeFile, "AcDbEntity")
             PrintLine(pFreeFile, 8)                 '图层名称
             PrintLine(pFreeFile, strShapeName)
-            PrintLine(pFreeFile, 62)
-            PrintLine(pFreeFile, pTextSymbol.Color.RGB)
+            ' Group 420 is the true colour as 0xRRGGBB; the symbol's RGB value holds red in its
+            ' lowest byte and blue in its third.
+            PrintLine(pFreeFile, 420)
+            PrintLine(pFreeFile, (pTextSymbol.Color.RGB And &HFF) * 65536 + (pTextSymbol.Color.RGB And &HFF00) + ((pTextSymbol.Color.RGB \ 65536) And &HFF))
             PrintLine(pFreeFile, 100)
             PrintLine(pFreeFile, "AcDbText")
 
