@@ -285,12 +285,9 @@ Namespace ESRI.ArcGIS.Geometry
 
         ''' <summary>Closes each ring whose last vertex is not its first.</summary>
         Public Sub Simplify() Implements ITopologicalOperator.Simplify
-            Dim rings As New List(Of Ring)
-            For i As Integer = 0 To GeometryCount - 1
-                rings.Add(PartInto(i, New Ring))
-            Next
             Dim closed As New Polygon
-            For Each part As Ring In rings
+            For i As Integer = 0 To GeometryCount - 1
+                Dim part As Ring = PartInto(i, New Ring)
                 If Not part.IsClosed AndAlso part.PointCount > 0 Then
                     part.AddPoint(part.Point(0))
                 End If
