@@ -16,7 +16,7 @@ namespace GPRS
         private string unit;
         private string jznum;
         private string g;
-        private string k;
+        private string datalogn;
         public string Name
         {
             get { return name; }
@@ -59,6 +59,6 @@ namespace GPRS
             }
         }
         public string G { get => g; set => g = value; }
-        public string DATALOGN { get => k; set => k = value; }
+        public string DATALOGN { get => datalogn; set => datalogn = value; }
     }
 }

@@ -11,12 +11,7 @@ namespace GPRSFrm
         private byte[] Bytes;
         private int Length;
 
-        private int o;
-        public int SCount
-        {
-            get { return o; }
-            set { o = value; }
-        }
+        public int SCount { get; set; }
         private int StartIndx = 6;
 
         public string ByteToHexString { get { return ByteToHexStr(Bytes); } }
@@ -60,17 +55,17 @@ namespace GPRSFrm
             }
 
             int TotalCont = (Length - 4) / RecordLen;
-            int SValue = 0;
+            int ValueIndx = 0;
 
             for (int thisCount = 0; thisCount < TotalCont; thisCount++)
             {
-                SValue = StrIndx + 4;
+                ValueIndx = StrIndx + 4;
                 // Cell 0 holds the timestamp and cells 1..chc hold the channels. chc must not
                 // exceed DATALOGNArr.Length.
-                string[] oneweek = new string[chc + 1];
+                string[] record = new string[chc + 1];
                 // High nibble is years after 2017, low nibble is the month. For example, 0x35
                 // gives 2020-5.
-                UInt16 year = (UInt16)((UInt16)(Bytes[StrIndx] >> 4) + 2017);
+                UInt16 year = (UInt16)((Bytes[StrIndx] >> 4) + 2017);
                 UInt16 month = (UInt16)(Bytes[StrIndx] & 0x0F);
                 int day = Bytes[StrIndx + 1];
                 int hour = Bytes[StrIndx + 2];
@@ -80,38 +75,38 @@ namespace GPRSFrm
                 s.Append(year).Append("-").Append(month).Append("-").Append(day);
                 s.Append(" ").Append(hour).Append(":").Append(min);
 
-                oneweek[0] = s.ToString();
+                record[0] = s.ToString();
                 for (int num = 0; num < chc; num++)
                 {
-                    // Widths other than 2 or 4 leave the cell null and do not advance SValue.
+                    // Widths other than 2 or 4 leave the cell null and do not advance ValueIndx.
                     switch (DATALOGNArr[num])
                     {
                         case 2:
 
                             // Big-endian. For example, 0x01 0x2C gives 300, and 0xFFFF is reported
                             // as -1.
-                            UInt32 wvalue = (UInt32)(Bytes[SValue] * 256 + Bytes[SValue + 1]);
+                            UInt32 wvalue = (UInt32)(Bytes[ValueIndx] * 256 + Bytes[ValueIndx + 1]);
                             if (wvalue == 65535)
-                                oneweek[num + 1] = -1 + "";
+                                record[num + 1] = -1 + "";
                             else
-                                oneweek[num + 1] = wvalue + "";
-                            SValue += 2;
+                                record[num + 1] = wvalue + "";
+                            ValueIndx += 2;
                             break;
                         case 4:
                             Int64 value = 0;
                             Int64 dvalue = 0;
                             // Four bytes assembled big-endian.
-                            value = (Int64)((UInt64)Bytes[SValue] << 24); dvalue |= value;
-                            value = (Int64)((UInt64)Bytes[SValue + 1] << 16); dvalue |= value;
-                            value = (Int64)((UInt64)Bytes[SValue + 2] << 8); dvalue |= value;
-                            value = Bytes[SValue + 3]; dvalue |= value;
+                            value = (Int64)((UInt64)Bytes[ValueIndx] << 24); dvalue |= value;
+                            value = (Int64)((UInt64)Bytes[ValueIndx + 1] << 16); dvalue |= value;
+                            value = (Int64)((UInt64)Bytes[ValueIndx + 2] << 8); dvalue |= value;
+                            value = Bytes[ValueIndx + 3]; dvalue |= value;
 
-                            oneweek[num + 1] = dvalue + "";
-                            SValue += 4;
+                            record[num + 1] = dvalue + "";
+                            ValueIndx += 4;
                             break;
                     }
                 }
-                BackList.Add(oneweek);
+                BackList.Add(record);
                 StrIndx += RecordLen;
             }
             return BackList;

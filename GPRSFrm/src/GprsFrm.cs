@@ -34,12 +34,12 @@ namespace GPRSFrm {
                         if (devType.dbch_devicetype == DBT_DEVTYP_PORT) {
                             // The port name, as UTF-16 text, starts right after the three fixed
                             // UInt32 header fields (12 bytes) of the port broadcast.
-                            string b = Marshal.PtrToStringUni((IntPtr)((long)m.LParam + (int)Marshal.SizeOf(typeof(DEV_BROADCAST_PORT_Fixed))));
+                            string portName = Marshal.PtrToStringUni((IntPtr)((long)m.LParam + Marshal.SizeOf(typeof(DEV_BROADCAST_PORT_Fixed))));
 
                             if (!String.IsNullOrEmpty(myCom.PortName)) {
                                 // Only removal of the port currently in use ends the read and
                                 // disconnects; unplugging any other port is ignored.
-                                if (b == myCom.PortName) {
+                                if (portName == myCom.PortName) {
                                     addText("设备已断开!");
                                     ReadFlag = false;
                                     Disconnect();
@@ -52,16 +52,16 @@ namespace GPRSFrm {
                         DEV_BROADCAST_HDR devType = (DEV_BROADCAST_HDR)Marshal.PtrToStructure(m.LParam, typeof(DEV_BROADCAST_HDR));
 
                         if (devType.dbch_devicetype == DBT_DEVTYP_PORT) {
-                            string b = Marshal.PtrToStringUni((IntPtr)((long)m.LParam + (int)Marshal.SizeOf(typeof(DEV_BROADCAST_PORT_Fixed))));
+                            string portName = Marshal.PtrToStringUni((IntPtr)((long)m.LParam + Marshal.SizeOf(typeof(DEV_BROADCAST_PORT_Fixed))));
                             // An inserted port is tried only while no port is open, so an existing
                             // connection is never replaced.
                             if (!myCom.IsOpen) {
-                                if (HandShake(b)) {
-                                    addText(String.Format("端口:{0}连接成功", b));
+                                if (HandShake(portName)) {
+                                    addText(String.Format("端口:{0}连接成功", portName));
                                     SetBtnEnable(true);
                                 }
                                 else {
-                                    addText(String.Format("端口:{0}通讯失败", b));
+                                    addText(String.Format("端口:{0}通讯失败", portName));
                                 }
                             }
                         }
@@ -89,7 +89,7 @@ namespace GPRSFrm {
         public static List<Model> chnlist = new List<Model>();//通道设备 
         public static DataSet ds;// 数据缓存
         private bool handshake_success = false;//握手成功
-        public string ImagesPath = AppDomain.CurrentDomain.BaseDirectory + "seller";
+        public string SellerCachePath = AppDomain.CurrentDomain.BaseDirectory + "seller";
         public bool IsReading = false;//是否正在读取数据
         public bool IsErase = false;//是否成功擦除
         public static int chc = 0;// 传感器个数
@@ -103,11 +103,11 @@ namespace GPRSFrm {
         /// </summary>
         public static int count = 0; // 命令已发送标志
         /// <summary>
-        /// s and n describe the batch currently requested; AnalyzeBytes checks a reply's record
-        /// count against n.
+        /// startIndex and batchSize describe the batch currently requested; AnalyzeBytes checks a
+        /// reply's record count against batchSize.
         /// </summary>
-        private long s = 0;//返回数据的起始索引
-        private int n = 0;//返回数据的条数
+        private long startIndex = 0;//返回数据的起始索引
+        private int batchSize = 0;//返回数据的条数
         /// <summary>
         /// Progress denominator, replaced by the record count from each header frame.
         /// </summary>
@@ -282,7 +282,7 @@ namespace GPRSFrm {
                 doc.Save(fileName);
             }
             catch (Exception ex) {
-                MessageBox.Show(ex.Message.ToString());
+                MessageBox.Show(ex.Message);
             }
         }
         #endregion
@@ -408,22 +408,22 @@ namespace GPRSFrm {
             }
             dt.Rows.Add(dr);
             long tcount = 1;
-            s = 1;//索引从1开始
-            n = 0;//读取的长度
-            int a = 0;//剩余条数
-            // Batch plan: 130 records with step 60 give tcount = 3 with a = 10. The batches are (s
-            // = 1, n = 60), (s = 61, n = 60) and (s = 121, n = 10). When dataCount divides evenly,
-            // every batch is 60. With 60 or fewer records there is one batch of exactly dataCount.
+            startIndex = 1;//索引从1开始
+            batchSize = 0;//读取的长度
+            int remainder = 0;//剩余条数
+            // Batch plan: 130 records with step 60 give tcount = 3 with remainder = 10. The batches
+            // are (startIndex = 1, batchSize = 60), (61, 60) and (121, 10). When dataCount divides
+            // evenly, every batch is 60. With 60 or fewer records there is one batch of exactly dataCount.
             if (dataCount > step) {
                 tcount = dataCount / step;
-                a = (int)(dataCount % step);
-                if (a > 0)
+                remainder = (int)(dataCount % step);
+                if (remainder > 0)
                     tcount++;
-                n = step;
+                batchSize = step;
             }
             else {
                 tcount = 1;
-                n = (int)dataCount;
+                batchSize = (int)dataCount;
             }
             while (ReadFlag) {
                 for (int i = 0; i < tcount; i++) {
@@ -432,12 +432,12 @@ namespace GPRSFrm {
                         return;
                     }
                     // count counts unanswered sends for this batch. AnalyzeBytes sets it back to 0
-                    // only when a CRC frame holds exactly n records. A short or bad reply
-                    // therefore resends the same s and n, and ten misses in a row abort the whole
-                    // read.
+                    // only when a CRC frame holds exactly batchSize records. A short or bad reply
+                    // therefore resends the same startIndex and batchSize, and ten misses in a row
+                    // abort the whole read.
                     for (int request = 0; request < 10; request++) {
                         count++;//命令已发出，等待返回数据
-                        byte[] rbytes = send_bytes_by_read(s, n);//读取数据
+                        byte[] rbytes = send_bytes_by_read(startIndex, batchSize);//读取数据
                         if (rbytes != null && rbytes.Length > 0) {
                             try {
                                 AnalyzeBytes(rbytes);
@@ -456,14 +456,15 @@ namespace GPRSFrm {
                             return;//跳出数据读取流程
                         }
                     }
-                    allBuffer += n;
+                    allBuffer += batchSize;
                     SetProgressBarValue(allBuffer);
-                    s += step;
+                    startIndex += step;
                     // The last batch shrinks to the remainder only here, one iteration before it.
-                    // When tcount is 1 this never matches, because n was already set to dataCount.
+                    // When tcount is 1 this never matches, because batchSize was already set to
+                    // dataCount.
                     if (i == (tcount - 2)) {
-                        if (a > 0) {
-                            n = a;
+                        if (remainder > 0) {
+                            batchSize = remainder;
                         }
                     }
                     if (i == (tcount - 1)) {
@@ -484,13 +485,11 @@ namespace GPRSFrm {
         /// <param name="i">起始索引</param>
         /// <param name="step">每次读取个数</param>
         public byte[] send_bytes_by_read(long i, int step) {
-            ushort ustep = (ushort)step;
-            byte[] bts = BitConverter.GetBytes(i);
             // The 9-byte read command is 0x67, then the start index big-endian in four bytes, then
             // the record count. Only the low byte of step is sent, so one request asks for at most
             // 255 records; GetData never asks for more than 60. For example, i = 61 and step = 60
             // give 67 00 00 00 3D 00 00 00 3C.
-            byte[] bytes1 = new byte[9] {
+            byte[] command = new byte[9] {
                 0x67,//读取命令
                 (byte)((i >> 24)),//索引的4个字节
                 (byte)(((i << 8) >> 24)),
@@ -499,14 +498,14 @@ namespace GPRSFrm {
                 0x00,//每次读取的4个字节
                 0x00,
                 0x00,
-                (byte)ustep
+                (byte)step
             };
-            int ss = Enumerable.Sum(DATALOGNArr);
+            int channelBytes = DATALOGNArr.Sum();
             // Expected reply length is one 4-byte timestamp plus every channel's DATALOGN bytes
             // per record, plus 4 trailing bytes. With DATALOGN values summing to 6 and step 60
             // that is (4 + 6) * 60 + 4 = 604 bytes.
-            int len = (4 + ss) * step + 4;//计算数据指令返回的长度
-            return myCom.Send(bytes1, null, len);
+            int len = (4 + channelBytes) * step + 4;//计算数据指令返回的长度
+            return myCom.Send(command, null, len);
         }
         /// <summary>
         /// 解析数据
@@ -538,10 +537,10 @@ namespace GPRSFrm {
                         DATALOGNArr = new int[chc];
                         //构建动态表格
                         DataTable dt = new DataTable("Table");
-                        dt.Columns.Add(new DataColumn("id", System.Type.GetType("System.String")));
-                        dt.Columns.Add(new DataColumn("time", System.Type.GetType("System.String")));
+                        dt.Columns.Add(new DataColumn("id", typeof(string)));
+                        dt.Columns.Add(new DataColumn("time", typeof(string)));
                         for (int i = 0; i < chc; i++) {
-                            dt.Columns.Add(new DataColumn("channel" + (i + 1), System.Type.GetType("System.String")));
+                            dt.Columns.Add(new DataColumn("channel" + (i + 1), typeof(string)));
                             //AGS[i] ==> "sn,g"
                             //ags[0] 通道编号
                             //ags[1] 对应的段落名
@@ -581,42 +580,41 @@ namespace GPRSFrm {
                         // A reply whose record count differs from the request is logged and
                         // dropped without touching count or id. The caller then treats it as a
                         // failed attempt and retries the batch. Log arguments: {0} records
-                        // received, {1} next id, {2} start index s, {3} requested n.
-                        if (datalist.Count != n) {
+                        // received, {1} next id, {2} startIndex, {3} requested batchSize.
+                        if (datalist.Count != batchSize) {
                             //在此记录数据log，方便分析
                             string logError = "本次获取共{0}条;ID从:{1}开始;命令获取条数{3},从:{2}开始;\n";
-                            Logger.SaveInfoLog(string.Format(logError, datalist.Count, id, s, n));
+                            Logger.SaveInfoLog(string.Format(logError, datalist.Count, id, startIndex, batchSize));
                             return;
                         }
                         count = 0;//读取完成
                         foreach (string[] arr in datalist) {
-                            string[] temp = arr;
                             DataTable dt = ds.Tables[0];
                             DataRow dr1 = dt.NewRow();
                             // id keeps counting across batches and is reset to 1 only at the start
                             // of GetData, so exported numbering is continuous.
                             dr1["id"] = id;
-                            dr1["time"] = temp[0];
+                            dr1["time"] = arr[0];
                             //转换为工程量用于表格显示
                             for (int i = 1; i <= chc; i++) {
                                 // Any JZNUM other than "0" sends the formula result through the
                                 // calibration lookup. The lookup yields an empty cell when no J
                                 // key matches, so uncalibrated values are not passed through.
                                 if (!chnlist[i - 1].JZNUM.Equals("0")) {
-                                    string jzdata = GetJZData(temp[i], chnlist[i - 1].AD);
+                                    string jzdata = GetJZData(arr[i], chnlist[i - 1].AD);
                                     //查询数据是否是有校正值
                                     dr1["channel" + i] = GetJZVal(jzdata, chnlist[i - 1].G, int.Parse(chnlist[i - 1].JZNUM));
                                 }
                                 else {
-                                    dr1["channel" + i] = GetJZData(temp[i], chnlist[i - 1].AD);
+                                    dr1["channel" + i] = GetJZData(arr[i], chnlist[i - 1].AD);
                                 }
                             }
                             id++;
                             dt.Rows.Add(dr1);
                         }
                     }
-                } catch (Exception exx) {
-                    addText("发生错误：" + exx.Message + " 请检查设备连接或重新连接设备");
+                } catch (Exception ex) {
+                    addText("发生错误：" + ex.Message + " 请检查设备连接或重新连接设备");
                 }
             }
         }
@@ -657,8 +655,8 @@ namespace GPRSFrm {
         }
 
         private void bt_export_Click(object sender, EventArgs e) {
-            long count = long.Parse(lb_count.Text);
-            if (count == 0) {
+            long dataCount = long.Parse(lb_count.Text);
+            if (dataCount == 0) {
                 MessageBox.Show("当前无可导出数据！");
                 return;
             }
@@ -695,8 +693,8 @@ namespace GPRSFrm {
                     MessageBox.Show("未连接设备，操作失败!");
                     return;
                 }
-                DialogResult trueFalse = MessageBox.Show("确定擦除设备的数据吗?", "警告", MessageBoxButtons.OKCancel, MessageBoxIcon.Question);
-                if (trueFalse == DialogResult.OK) {
+                DialogResult answer = MessageBox.Show("确定擦除设备的数据吗?", "警告", MessageBoxButtons.OKCancel, MessageBoxIcon.Question);
+                if (answer == DialogResult.OK) {
                     // IsErase is cleared before sending, so only an erase acknowledgement in this
                     // reply reports success.
                     IsErase = false;
@@ -807,7 +805,7 @@ namespace GPRSFrm {
             }));
         }
 
-        public void SetDefalutLabelVisible(bool isVisible) {
+        public void SetDefaultLabelVisible(bool isVisible) {
             if (this.InvokeRequired) {
                 this.Invoke(new Action(() => {
                     lbl_Default.Visible = isVisible;
@@ -828,13 +826,13 @@ namespace GPRSFrm {
                 if (Ping()) {
                     ipInfo AdverResult = GetIPInfo();
                     string Url = String.Format("http://ads.example:5116/api/DeviceInfo/ShowDevice?DeviceID={0}&IP={1}&City={2}", DeviceID, AdverResult.cip, AdverResult.cname);//拿某IP某城市数据
-                    String postData = HttpGet(Url);
-                    SellerInfo Result = JsonConvert.DeserializeObject<SellerInfo>(postData);
+                    String json = HttpGet(Url);
+                    SellerInfo Result = JsonConvert.DeserializeObject<SellerInfo>(json);
 
-                    // The raw JSON reply is cached in the file at ImagesPath and shown on the next
-                    // start before the network is tried.
-                    using (StreamWriter sw = new StreamWriter(ImagesPath, false)) {
-                        sw.Write(postData);
+                    // The raw JSON reply is cached in the file at SellerCachePath and shown on the
+                    // next start before the network is tried.
+                    using (StreamWriter sw = new StreamWriter(SellerCachePath, false)) {
+                        sw.Write(json);
                     }
                     InitAd(Result);
                     return true;
@@ -847,9 +845,9 @@ namespace GPRSFrm {
         #endregion
 
         public void GetSellerInfoByLocal() {
-            if (File.Exists(ImagesPath)) {
-                using (StreamReader sw = new StreamReader(ImagesPath)) {
-                    String readStr = sw.ReadToEnd();
+            if (File.Exists(SellerCachePath)) {
+                using (StreamReader sr = new StreamReader(SellerCachePath)) {
+                    String readStr = sr.ReadToEnd();
                     // Blank content or the literal text "null" in the cache is skipped.
                     if (!String.IsNullOrWhiteSpace(readStr) && readStr != "null") {
                         SellerInfo Result = JsonConvert.DeserializeObject<SellerInfo>(readStr);
@@ -889,7 +887,6 @@ namespace GPRSFrm {
                         pl_ad.Controls.Clear();
                     }
                     foreach (ProductResult Product in Result.Products) {
-                        Action inAction = null;
                         uc_Productinfo u = new uc_Productinfo();
                         u.Dock = DockStyle.Top;
                         u.SetIntroduce("产品名称：" + Product.ProductName + "\n产品介绍：" + Product.Introduce);
@@ -898,16 +895,15 @@ namespace GPRSFrm {
                             u.SetPicture(System.Drawing.Image.FromStream(new MemoryStream(Product.FileStream)));
                         }
                         if (this.InvokeRequired) {
-                            inAction = (() => {
+                            this.Invoke(new Action(() => {
                                 pl_ad.Controls.Add(u);
-                            });
-                            this.Invoke(inAction);
+                            }));
                         }
                         else {
                             pl_ad.Controls.Add(u);
                         }
                     }
-                    SetDefalutLabelVisible(false);
+                    SetDefaultLabelVisible(false);
                 }
             }
         }
@@ -950,22 +946,9 @@ namespace GPRSFrm {
         }
 
         class ipInfo {
-            private string cip1;
-            private string cid1;
-            private string cname1;
-
-            public string cip {
-                get { return cip1; }
-                set { cip1 = value; }
-            }
-            public string cid {
-                get { return cid1; }
-                set { cid1 = value; }
-            }
-            public string cname {
-                get { return cname1; }
-                set { cname1 = value; }
-            }
+            public string cip { get; set; }
+            public string cid { get; set; }
+            public string cname { get; set; }
         }
 
         #region Windows 窗体设计器生成的代码

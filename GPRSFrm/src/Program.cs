@@ -8,11 +8,11 @@ namespace GPRSFrm {
         /// </summary>
         [STAThread]
         static void Main() {
-            bool flag;
+            bool createdNew;
             // The mutex is named after the product and held by the using block until Run returns,
-            // so any later launch sees flag false.
-            using (new System.Threading.Mutex(true, Application.ProductName, out flag)) {
-                if (flag) {
+            // so any later launch sees createdNew false.
+            using (new System.Threading.Mutex(true, Application.ProductName, out createdNew)) {
+                if (createdNew) {
                     Application.EnableVisualStyles();
                     Application.SetCompatibleTextRenderingDefault(false);
                     Application.Run(new GprsFrm());

@@ -57,13 +57,13 @@ namespace GPRS.Tests
                 byte[] frame = Frames.WithCrc(
                     0x35, 7, 8, 9, 0x01, 0x2C, 0x00, 0x01, 0x86, 0xA0, 0x00, 0x02,
                     0x35, 7, 8, 10, 0x00, 0x64, 0x00, 0x00, 0x00, 0x64, 0x00, 0x01);
-                typeof(GprsFrm).GetField("n", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, 3);
+                typeof(GprsFrm).GetField("batchSize", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, 3);
                 GprsFrm.count = 1;
                 form.AnalyzeBytes(frame);
                 Assert.Equal(0, table.Rows.Count);
                 Assert.Equal(1, GprsFrm.count);
 
-                typeof(GprsFrm).GetField("n", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, 2);
+                typeof(GprsFrm).GetField("batchSize", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, 2);
                 GprsFrm.id = 1;
                 form.AnalyzeBytes(frame);
                 Assert.Equal(0, GprsFrm.count);
