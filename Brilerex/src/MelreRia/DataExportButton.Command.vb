@@ -16,12 +16,12 @@ Partial Public Class DataExportButton
         MyBase.New("DataExport.M400")
     End Sub
     Public Overrides Sub OnClick()
-        Dim frmCreatDict As New DataExportForm(m_pHookHelper.Hook)
+        Dim frmDataExport As New DataExportForm(m_pHookHelper.Hook)
         ' The display handle is an integer; Control.FromHandle needs an IntPtr.
         Dim hwnd As New IntPtr(m_pHookHelper.ActiveView.ScreenDisplay.hWnd)
         ' Owned by the map's hosting form, so the dialog stays above that window.
-        frmCreatDict.Owner = Control.FromHandle(hwnd).FindForm()
-        frmCreatDict.ShowDialog()
+        frmDataExport.Owner = Control.FromHandle(hwnd).FindForm()
+        frmDataExport.ShowDialog()
     End Sub
 End Class
 End Namespace

@@ -82,7 +82,7 @@ Namespace MelreRia
             Dim pDatasetName As ESRI.ArcGIS.Geodatabase.IDatasetName
             Dim pWSNM As ESRI.ArcGIS.Geodatabase.IWorkspaceName
 
-            Dim strFilePath As String
+            Dim strBaseName As String
             Dim strTempFile As String
             Dim strArry() As String
 
@@ -124,10 +124,10 @@ Namespace MelreRia
                 pSaveFileDlg.CheckFileExists = True
                 If Not strTempFile = "" Then
                     ' The chosen file is split into a folder and a base name. For example,
-                    ' "C:\out\roads.dxf" gives strFilePath = "roads" and strTempFile = "C:\out\".
+                    ' "C:\out\roads.dxf" gives strBaseName = "roads" and strTempFile = "C:\out\".
                     ' Everything after the first dot is dropped, so "a.b.dxf" gives "a".
                     strArry = Split(strTempFile, "\")
-                    strFilePath = Split(strArry(UBound(strArry)), ".")(0)
+                    strBaseName = Split(strArry(UBound(strArry)), ".")(0)
                     strTempFile = GetDirect(strArry)
 
                     '根据图层类型进行输出分析，SHP,DXF,GRD
@@ -145,7 +145,7 @@ Namespace MelreRia
                             pDatasetName = pTmpFeatureClassName
                             ' The dataset name is the base name without an extension. The
                             ' shapefile workspace adds the component files itself.
-                            pDatasetName.Name = strFilePath
+                            pDatasetName.Name = strBaseName
                             pDatasetName.WorkspaceName = pWSNM
 
                             ' The drawing is built from a shapefile copy written to the output
@@ -155,7 +155,7 @@ Namespace MelreRia
                             ' ConvertFeatureClass works on name objects, not open classes. The
                             ' empty string is the configuration keyword, 100 is the flush
                             ' interval, and 0 is the parent window handle.
-                            pFeatureCon.ConvertFeatureClass(CType(pFeatureClassName, ESRI.ArcGIS.Geodatabase.IFeatureClassName), Nothing, Nothing, pTmpFeatureClassName, Nothing, Nothing, "", 100, 0)
+                            pFeatureCon.ConvertFeatureClass(pFeatureClassName, Nothing, Nothing, pTmpFeatureClassName, Nothing, Nothing, "", 100, 0)
 
                             MsgBox("转换完成！请到所确定的目录查看结果。", MsgBoxStyle.OkOnly, "信息提示")
                         Case 2 '如果输出为DXF图件
@@ -177,7 +177,7 @@ Namespace MelreRia
 
                             ' strTempFile ends with a backslash, so the drawing lands next to the
                             ' chosen name. Output mode replaces an existing file.
-                            FileOpen(lngFreeFile, strTempFile & strFilePath & ".dxf", OpenMode.Output)
+                            FileOpen(lngFreeFile, strTempFile & strBaseName & ".dxf", OpenMode.Output)
 
                             Try
                                 '注记图层直接以.dxf格式输出
@@ -196,7 +196,7 @@ Namespace MelreRia
                                     While Not pAnnoFeature Is Nothing
                                         pTextElement = CType(pAnnoFeature.Annotation, ESRI.ArcGIS.Carto.ITextElement)
 
-                                        WriteText(lngFreeFile, pTextElement, strFilePath)
+                                        WriteText(lngFreeFile, pTextElement, strBaseName)
 
                                         pAnnoFeature = pCursor.NextFeature
                                     End While
@@ -234,12 +234,12 @@ Namespace MelreRia
                             pWSNM = pDataSet.FullName
                             pTmpFeatureClassName = New FeatureClassName
                             pDatasetName = pTmpFeatureClassName
-                            pDatasetName.Name = strFilePath
+                            pDatasetName.Name = strBaseName
                             pDatasetName.WorkspaceName = pWSNM
 
                             Dim pFeatureCon As New FeatureDataConverter
                             Try
-                                pFeatureCon.ConvertFeatureClass(CType(pFeatureClassName, ESRI.ArcGIS.Geodatabase.IFeatureClassName), Nothing, Nothing, pTmpFeatureClassName, Nothing, Nothing, "", 100, 0)
+                                pFeatureCon.ConvertFeatureClass(pFeatureClassName, Nothing, Nothing, pTmpFeatureClassName, Nothing, Nothing, "", 100, 0)
                             Catch
                                 ' The drawing file is closed before the error goes on to the caller.
                                 FileClose(pFreeFileArray)
@@ -255,7 +255,7 @@ Namespace MelreRia
                             pWsf = CType(pWorkspaceOut, ESRI.ArcGIS.Geodatabase.IFeatureWorkspace)
                             ' OpenFeatureClass is given the base name plus ".shp" to reopen the
                             ' shapefile the converter just wrote.
-                            pFeaCls = pWsf.OpenFeatureClass(strFilePath & ".shp")
+                            pFeaCls = pWsf.OpenFeatureClass(strBaseName & ".shp")
                             pFeaCursor = pFeaCls.Search(Nothing, False)
                             pFeature = pFeaCursor.NextFeature
                             Try
@@ -291,7 +291,7 @@ Namespace MelreRia
                                         pParts = CType(pPolyline, ESRI.ArcGIS.Geometry.IGeometryCollection)
                                         For lngPart = 0 To pParts.GeometryCount - 1
                                             pPointColl = CType(pParts.Geometry(lngPart), ESRI.ArcGIS.Geometry.IPointCollection)
-                                            Call WriteHead(lngFreeFile, CType(pPointColl, ESRI.ArcGIS.Geometry.ICurve), strFilePath, pPointColl)
+                                            Call WriteHead(lngFreeFile, CType(pPointColl, ESRI.ArcGIS.Geometry.ICurve), strBaseName, pPointColl)
                                             '输出线信息
                                             For lngIndex = 0 To pPointColl.PointCount - 1
                                                 pPoint = pPointColl.Point(lngIndex)
@@ -317,7 +317,7 @@ Namespace MelreRia
                                             PrintLine(lngFreeFile, 100)
                                             PrintLine(lngFreeFile, "AcDbEntity")
                                             PrintLine(lngFreeFile, 8)
-                                            PrintLine(lngFreeFile, strFilePath)
+                                            PrintLine(lngFreeFile, strBaseName)
                                             PrintLine(lngFreeFile, 100)
                                             PrintLine(lngFreeFile, "AcDbPoint")
                                             PrintLine(lngFreeFile, 10)
@@ -342,7 +342,7 @@ Namespace MelreRia
                                 pTmpFeatureClassName = Nothing
                                 pDatasetName = Nothing
                                 GC.Collect()
-                                DeleteTemFile(strTempFile, strFilePath)
+                                DeleteTemFile(strTempFile, strBaseName)
                                 Me.Cursor = Cursors.Default
                                 MsgBox(ex.Message, MsgBoxStyle.OkOnly, "错误提示")
                                 Exit Sub
@@ -368,7 +368,7 @@ Namespace MelreRia
                             GC.Collect()
 
                             '删除生成的shp文件
-                            DeleteTemFile(strTempFile, strFilePath)
+                            DeleteTemFile(strTempFile, strBaseName)
 
                             MsgBox("转换完成！请到所确定的目录查看结果。", MsgBoxStyle.OkOnly, "信息提示")
                         Case 3 '如果输出为GRD图件
@@ -415,8 +415,6 @@ Namespace MelreRia
 
         Private Function GetCadWorkSpaceName(ByVal strCadWorkspacePath As String) As ESRI.ArcGIS.Geodatabase.IWorkspaceName
             Dim pWorkspaceName As ESRI.ArcGIS.Geodatabase.IWorkspaceName
-            Dim pDSName As ESRI.ArcGIS.Geodatabase.IDatasetName
-            Dim pName As ESRI.ArcGIS.esriSystem.IName
 
             pWorkspaceName = New WorkspaceName
             pWorkspaceName.WorkspaceFactoryProgID = "esriDataSourcesFile.CadWorkspaceFactory"

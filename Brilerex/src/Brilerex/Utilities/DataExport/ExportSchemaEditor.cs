@@ -669,11 +669,11 @@ namespace Brilerex.Utilities.DataExport
                     {
                         // Get the item values with the index
                         ExportField exportField =
-                            section.Fields[currentIndex] as ExportField;
+                            section.Fields[currentIndex];
 
                         // Get also the previous one
                         ExportField upField =
-                            section.Fields[currentIndex - 1] as ExportField;
+                            section.Fields[currentIndex - 1];
 
                         // Swap the items (up)
                         section.Fields[currentIndex] = upField;
@@ -705,11 +705,11 @@ namespace Brilerex.Utilities.DataExport
                     {
                         // Get the item values with the index
                         ExportField exportField =
-                            section.Fields[currentIndex] as ExportField;
+                            section.Fields[currentIndex];
 
                         // Get also the next one
                         ExportField downField =
-                            section.Fields[currentIndex + 1] as ExportField;
+                            section.Fields[currentIndex + 1];
 
                         // Swap the items (down)
                         section.Fields[currentIndex] = downField;
@@ -793,11 +793,11 @@ namespace Brilerex.Utilities.DataExport
                 {
                     // Get the item values with the index
                     ExportSection exportSection =
-                        schema.Sections[currentIndex] as ExportSection;
+                        schema.Sections[currentIndex];
 
                     // Get also the previous one
                     ExportSection upSection =
-                        schema.Sections[currentIndex - 1] as ExportSection;
+                        schema.Sections[currentIndex - 1];
 
                     // Swap the items (up)
                     schema.Sections[currentIndex] = upSection;
@@ -831,11 +831,11 @@ namespace Brilerex.Utilities.DataExport
                 {
                     // Get the item values with the index
                     ExportSection exportSection =
-                        schema.Sections[currentIndex] as ExportSection;
+                        schema.Sections[currentIndex];
 
                     // Get also the next one
                     ExportSection downSection =
-                        schema.Sections[currentIndex + 1] as ExportSection;
+                        schema.Sections[currentIndex + 1];
 
                     // Swap the items (down)
                     schema.Sections[currentIndex] = downSection;
